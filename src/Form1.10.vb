@@ -8,7 +8,7 @@ Partial Public Class Form1
     Friend WithEvents Label16 As System.Windows.Forms.Label
     Friend WithEvents Label17 As System.Windows.Forms.Label
 
-    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         ListView5.Items.Clear()
         Button5.Enabled = False
         Dim j As New Object
@@ -96,20 +96,20 @@ Partial Public Class Form1
         Button5.Enabled = True
     End Sub
 
-    Private Sub ListView2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ListView2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView2.SelectedIndexChanged
         On Error Resume Next
         TextBox9.Text = ListView2.SelectedItems(0).SubItems(12).Text
     End Sub
 
-    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         savesz(True)
     End Sub
 
-    Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox1.TextChanged
         TextBox2.Text = ""
     End Sub
 
-    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
         ' Flags the first selected lot by its pmid and updates the row in place. A later search no
         ' longer returns it because of the spzt filter.
         conn.execute("update cjj set spzt=1 where pmid=" & ListView5.SelectedItems(0).SubItems(0).Text)
@@ -120,7 +120,7 @@ Partial Public Class Form1
         Label17.Text = "已标记售出状态记录数：" & conn.execute("select count(*) from cjj where pmlx='一口价' and spzt=1")(0).value
     End Sub
 
-    Private Sub ListView5_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ListView5_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView5.SelectedIndexChanged
         On Error Resume Next
         Dim i As Integer
         Dim xzsy As Double = 0
@@ -154,7 +154,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub ListView6_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ListView6_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView6.SelectedIndexChanged
         If ListView6.SelectedItems.Count > 0 Then
             TextBox3.Text = ListView6.SelectedItems(0).Text
             TextBox10.Text = ListView6.SelectedItems(0).SubItems(1).Text

@@ -6,7 +6,7 @@ Partial Public Class Form1
 
     Friend WithEvents TextBox6 As System.Windows.Forms.TextBox
 
-    Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button12.Click
         If TextBox6.Text = "" Then
             MsgBox("添加拍卖需要填写""最高出价""")
             Exit Sub

@@ -41,7 +41,7 @@ Partial Public Class Form1
 
 
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim i, i2 As Long, n As Integer, d1 As Date
         Dim r1 As xx
         Dim s, s1, s2, s3 As String, y As ListViewItem
@@ -95,7 +95,7 @@ Partial Public Class Form1
         rs.open("select min(pmid) FROM cjj WHERE pmlx='拍卖'", conn, 1, 1)
         ' After that pruning, rows of any type with a pmid below the smallest remaining 拍卖 pmid
         ' are also deleted.
-        s3 = "DELETE * FROM cjj WHERE pmid<" & rs(0).value
+        s3 = "DELETE * FROM cjj WHERE pmid<" & checkdbnull(rs(0).value, 0)
         rs = CreateObject("adodb.recordset")
         rs.open(s3, conn, 1, 3)
 

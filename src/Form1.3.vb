@@ -300,13 +300,14 @@ Partial Public Class Form1
                 End If
 
                 st = InStr(pp, "结束时间：")
-                ' Only times starting with "201" and longer than 8 characters are accepted. If
+                ' Only times starting with "20" (the years 2000 to 2099) and longer than 8 characters
+                ' are accepted. If
                 ' that end time is already past the current time shifted by sjc seconds, the
                 ' lot counts as ended and dqjg becomes the price.
-                st = InStr(st + 1, pp, ">201")
+                st = InStr(st + 1, pp, ">20")
                 ed = InStr(st + 1, pp, "<")
                 gxsj = Mid(pp, st + 1, ed - st - 1)
-                If InStr(gxsj, "201") = 1 And gxsj.Length > 8 Then
+                If InStr(gxsj, "20") = 1 And gxsj.Length > 8 Then
                     hqcjj.pmjssj = gxsj
                     If DateDiff("s", Now.AddSeconds(sjc), hqcjj.pmjssj) < 0 Then
                         hqcjj.zt = 2

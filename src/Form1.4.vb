@@ -180,7 +180,7 @@ Partial Public Class Form1
         If zgcj > jj And jj > 0 And you > 1 Then zgcj = jj
     End Sub
 
-    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
         Dim cjxx As xx
         ' Every field of cjxx is assigned before it is passed ByRef, so none of them is left
         ' uninitialized.

@@ -8,7 +8,7 @@ Partial Public Class Form1
     ''' elements before dqzh runs. p_grade also acts as a cache: a slot whose grade text already
     ''' contains its pin skips the network lookup.
     ''' </summary>
-    Dim p_cookies() As String, p_nick() As String, p_userid() As String, p_grade() As String
+    Dim p_cookies(4) As String, p_nick(4) As String, p_userid(4) As String, p_grade(4) As String
     ''' <summary>
     ''' Current account slot, kept in 0 to 4 by the Mod 5 in dqzh. It is reset to 0 when dqzh is
     ''' called with csh set.
@@ -86,7 +86,7 @@ Partial Public Class Form1
                 End If
             End If
             p_nick(n) = HttpUtility.UrlDecode(sz(n))
-            Dim XHR, url As String
+            Dim XHR As Object, url As String
             ' The grade is only fetched for a non-empty pin not yet present in p_grade(n). Repeat
             ' calls therefore reuse the earlier result, and a different account placed in a slot
             ' triggers a fresh lookup.
@@ -174,7 +174,7 @@ Partial Public Class Form1
                     ' Apostrophes in syzt are doubled so they stay inside the SQL literal.
                     rs.Open("select min(lsjj) as mi from cjj where lsjj>0 and spid=" & CLng(cjxx.spid) & "and syzt='" & Replace(cjxx.syzt, "'", "''") & "'", conn, 1, 1)
                     If Not rs.eof Then
-                        lsjj = rs!mi.value
+                        lsjj = checkdbnull(rs!mi.value, 0)
                     End If
                     item.Text = arr(0)
                     item.SubItems.Add("[" & cjxx.syzt & "]" & cjxx.spname)
@@ -246,7 +246,7 @@ Partial Public Class Form1
                 rs = CreateObject("adodb.recordset")
                 rs.Open("select min(cjj) as mi from cjj where cjj>1 and spid=" & CLng(cjxx.spid), conn, 1, 1)
                 If Not rs.eof Then
-                    mjja = rs!mi.value
+                    mjja = checkdbnull(rs!mi.value, 0)
                 End If
                 jj = mjja * 0.5
             End If
@@ -293,7 +293,7 @@ Partial Public Class Form1
     ''' Requires both the id and the price limit. It builds the field string that addpm splits and
     ''' passes an empty word, so the row lands in ListView1 or ListView7.
     ''' </summary>
-    Private Sub Button2_Click(sender As Object, e As EventArgs)
+    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         If TextBox1.Text = "" Or TextBox2.Text = "" Then
             MsgBox("添加拍卖需要填写<拍卖ID>和<最高出价>")
             Exit Sub
@@ -315,7 +315,7 @@ Partial Public Class Form1
     ''' Opens a page in WebBrowser1, passing the product name with its version and a fixed value in
     ''' the query string.
     ''' </summary>
-    Private Sub Button3_Click(sender As Object, e As EventArgs)
+    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
         Dim psw As String, ls As String
         psw = "tishi"
         ls = Application.ProductName & Application.ProductVersion

@@ -133,10 +133,29 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
+    ''' Bids the current price plus the lowest raise with the current account. An accepted bid
+    ''' sets cjcg and counts in cjcs; the site's bid-limit answer sets ipsxbz; any other refusal
+    ''' moves on to the next account.
+    ''' </summary>
+    Sub qp(ByVal pmid As Long, ByVal zxcjjg As Long, ByRef cjcs As Long, ByRef cjcg As Boolean, ByVal xx As xx)
+        Dim sc As String = ""
+        cjcg = False
+        xmlpost("http://paimai.jd.com/services/bid.action?paimaiId=" & pmid & "&price=" & (xx.dqjg + xx.zdjj), "", sc, p_cookies(p_1))
+        If InStr(sc, "出价成功") > 0 Then
+            cjcg = True
+            cjcs = cjcs + 1
+        ElseIf InStr(sc, "上限") > 0 Then
+            ipsxbz = True
+        Else
+            dqzh(True, False)
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Works in two passes. The first refreshes price and time and may call qp. The second runs
     ''' only on ticks with no bid, and it settles ended lots and records their outcome.
     ''' </summary>
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
 
         Dim xx As xx
         Dim dqjg As Long

@@ -75,7 +75,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Item pages are the site root followed by the row text, used as the item id.
     ''' </summary>
-    Private Sub Button6_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button6_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         If ListView1.SelectedItems.Count > 0 Then
             openurl("http://paimai.jd.com/" & ListView1.SelectedItems.Item(0).Text)
         Else
@@ -83,7 +83,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Button9_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub Button9_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button9.Click
         If ListView2.SelectedItems.Count > 0 Then
             openurl("http://paimai.jd.com/" & ListView2.SelectedItems.Item(0).Text)
         Else
@@ -102,7 +102,7 @@ Partial Public Class Form1
     ''' Old results are cleared first; the button stays disabled until getdata returns, and an empty
     ''' keyword only shows a prompt.
     ''' </summary>
-    Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
         ListView3.Items.Clear()
         Button11.Enabled = False
         If TextBox5.Text <> "" Then
@@ -116,7 +116,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Same flow as the auction search, but it searches fixed-price offers and fills ListView4.
     ''' </summary>
-    Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
         Button14.Enabled = False
         ListView4.Items.Clear()
         If TextBox8.Text <> "" Then
@@ -130,7 +130,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Uses the same URL rule as the other open handlers, applied to ListView4.
     ''' </summary>
-    Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button13.Click
         If ListView4.SelectedItems.Count > 0 Then
             openurl("http://paimai.jd.com/" & ListView4.SelectedItems.Item(0).Text)
         Else

@@ -10,7 +10,7 @@ Partial Public Class Form1
     Friend WithEvents ListView5 As System.Windows.Forms.ListView
     Friend WithEvents TextBox9 As System.Windows.Forms.TextBox
 
-    Private Sub Button18_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button18_Click(sender As System.Object, e As System.EventArgs) Handles Button18.Click
         ListView5.Items.Clear()
         Button18.Enabled = False
         Dim tj As Long
@@ -160,7 +160,7 @@ Partial Public Class Form1
     ''' Opens the selected row's auction page by its pmid, or the site's root page when nothing is
     ''' selected.
     ''' </summary>
-    Private Sub Button19_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button19_Click(sender As System.Object, e As System.EventArgs) Handles Button19.Click
         If ListView5.SelectedItems.Count > 0 Then
             openurl("http://paimai.jd.com/" & ListView5.SelectedItems(0).Text)
         Else
@@ -168,7 +168,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub ListView1_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub ListView1_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles ListView1.SelectedIndexChanged
         ' Suppresses the error raised when nothing is selected or the row has fewer than thirteen
         ' columns, leaving TextBox9 unchanged.
         On Error Resume Next

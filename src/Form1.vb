@@ -153,8 +153,28 @@ Partial Public Class Form1
 
 
     '保存设置
+    ''' <summary>
+    ''' Writes 设置.ini in the line order Form1_Load reads it back; only the save button tells the
+    ''' user.
+    ''' </summary>
+    Sub savesz(ByVal tishi As Boolean)
+        Dim s As String
+        s = "扫描计算出价=" & CheckBox1.Checked & vbCrLf
+        s = s & "最后几秒出价=" & CheckBox3.Checked & vbCrLf
+        s = s & "提前出价=" & CheckBox2.Checked & vbCrLf
+        s = s & "自动出价=" & CheckBox4.Checked & vbCrLf
+        s = s & "每秒出价数=" & ComboBox2.SelectedIndex + 1 & vbCrLf
+        s = s & "扫描位置=" & p_id & vbCrLf
+        s = s & "计算二手价=" & CheckBox6.Checked & vbCrLf
+        s = s & "计算未使用=" & CheckBox7.Checked & vbCrLf
+        s = s & "计算使用过=" & CheckBox8.Checked & vbCrLf
+        s = s & "计算维修过=" & CheckBox9.Checked & vbCrLf
+        s = s & "固定出价=" & CheckBox10.Checked
+        System.IO.File.WriteAllText(Application.StartupPath & "\设置.ini", s, System.Text.Encoding.Default)
+        If tishi Then MsgBox("设置已保存。")
+    End Sub
 
-    Private Sub Form1_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub Form1_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Settings are saved before End, because End stops the process immediately.
         savesz(False)
 

@@ -1,0 +1,16 @@
+Public Class StartTests
+    <Fact>
+    Sub Start_reads_settings_rules_accounts_and_site_clock()
+        Using h As New Harness(sql:={"insert into zgcj (gjc,zgcj,rq) values ('100001',800,julianday('now'))"})
+            Assert.True(h.F.CheckBox3.Checked)
+            Assert.False(h.F.CheckBox1.Checked)
+            Assert.Equal(0, h.F.ComboBox2.SelectedIndex)
+            Assert.Equal("100001", h.F.ListView6.Items(0).Text)
+            Assert.Equal("800", h.F.ListView6.Items(0).SubItems(1).Text)
+            Assert.Contains("<1>jd_tester01(金牌会员)", h.F.Text)
+            Assert.InRange(CLng(h.Field("sjc")), -2, 2)
+            Assert.True(h.F.Timer1.Enabled)
+            Assert.Contains("5秒", h.Boxes.Single())
+        End Using
+    End Sub
+End Class
