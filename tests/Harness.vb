@@ -14,6 +14,7 @@ Public Class Harness
     Shared ReadOnly Dir As String = Application.StartupPath
     Shared ReadOnly Repo As String = Path.GetFullPath(Path.Combine(New Uri(GetType(Harness).Assembly.CodeBase).LocalPath, "..", "..", "..", "..", ".."))
     Public Site As Site
+    Public TimerStarted As Boolean
     Public F As Form1
     Public ReadOnly Boxes As New List(Of String)
     Private ReadOnly closer As New Timer With {.Interval = 50}
@@ -36,6 +37,9 @@ Public Class Harness
         closer.Start()
         F = New Form1
         F.Show()
+        ' The tests tick Timer1 themselves.
+        TimerStarted = F.Timer1.Enabled
+        F.Timer1.Enabled = False
     End Sub
 
     Private Sub CloseBoxes()
@@ -48,7 +52,6 @@ Public Class Harness
     ''' <summary>Runs one of Form1's private handlers, as its control's event does.</summary>
     Public Sub Run(ByVal handler As String)
         GetType(Form1).GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(F, {F, EventArgs.Empty})
-        Application.DoEvents()
     End Sub
 
     Public Function Field(ByVal name As String) As Object

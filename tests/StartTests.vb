@@ -9,7 +9,7 @@ Public Class StartTests
             Assert.Equal("800", h.F.ListView6.Items(0).SubItems(1).Text)
             Assert.Contains("<1>jd_tester01(金牌会员)", h.F.Text)
             Assert.InRange(CLng(h.Field("sjc")), -2, 2)
-            Assert.True(h.F.Timer1.Enabled)
+            Assert.True(h.TimerStarted)
             Assert.Contains("5秒", h.Boxes.Single())
         End Using
     End Sub

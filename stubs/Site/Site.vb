@@ -104,7 +104,7 @@ Public Class Site
     ''' <summary>The reply to one request, or Nothing for a page that doesn't exist.</summary>
     Public Function Answer(ByVal host As String, ByVal path As String, ByVal q As Specialized.NameValueCollection, ByVal form As Specialized.NameValueCollection, ByVal cookie As String, ByVal client As String) As String
         Dim lot As Lot = Nothing
-        Dim id = If(q("paimaiId"), path.TrimStart("/"c))
+        Dim id = If(If(q("paimaiId"), q("paimaiIds")), path.TrimStart("/"c))
         If IsNumeric(id) Then Lots.TryGetValue(Val(id), lot)
         Select Case host & path
             Case "paimai.jd.com/"

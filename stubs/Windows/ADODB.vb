@@ -78,6 +78,7 @@ Namespace ADODB
         ''' </summary>
         Public Sub Open(ByVal sql As String, ByVal activeConnection As Object, Optional ByVal cursorType As Object = 0, Optional ByVal lockType As Object = 1)
             conn = activeConnection
+            Close()
             sql = Connection.ToSqlite(sql)
             Dim m = Regex.Match(sql, "^\s*select\s+\*\s+from\s+(\w+)", RegexOptions.IgnoreCase)
             If m.Success Then
@@ -169,6 +170,9 @@ Namespace ADODB
         End Sub
 
         Public Sub Close()
+            table = Nothing
+            names.Clear() : types.Clear() : rows.Clear() : rowids.Clear() : changed.Clear()
+            pos = 0
             State = 0
         End Sub
 
