@@ -372,8 +372,9 @@ Partial Public Class Form1
 
             Next
         End If
-        ' getdata runs after settlement whenever no lot was a bidding candidate this tick.
-        If zjs = 0 Then
+        ' getdata runs after settlement whenever no lot was a bidding candidate this tick, unless
+        ' the bid limit stopped the timer (getdata would switch it back on).
+        If zjs = 0 And Not ipsxbz Then
             getdata("", "拍卖")
         End If
     End Sub
