@@ -1,5 +1,8 @@
 ''' <summary>One test a job of shared/jobs.md, driven through Form1's own handlers.</summary>
 Public Class JobTests
+    Const Headphones As String = "insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt,spname,yuanjia) values (11,100001,'拍卖',julianday('now','localtime')-1,900,'未使用','索尼耳机',2299)"
+    Const Cooker As String = "insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt,spname,yuanjia) values (12,100003,'一口价',julianday('now','localtime')-1,199,'未使用','美的电饭煲',499)"
+
     <Fact>
     Sub Settings_are_saved_and_read_back()
         Using h As New Harness
@@ -28,8 +31,7 @@ Public Class JobTests
 
     <Fact>
     Sub Suggested_ceiling_comes_from_the_history()
-        Using h As New Harness(sql:={"insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt) values (1,100001,'拍卖',julianday('now','localtime')-1,1000,'未使用')",
-                                     "insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt) values (2,100001,'拍卖',julianday('now','localtime')-2,600,'未使用')"})
+        Using h As New Harness(sql:=RuleTests.History)
             h.F.TextBox1.Text = "20000001"
             h.Run("Button1_Click")
             Assert.Equal("700", h.F.TextBox2.Text)
@@ -135,8 +137,7 @@ Public Class JobTests
 
     <Fact>
     Sub History_lists_stored_lots()
-        Using h As New Harness(sql:={"insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt,spname,yuanjia) values (11,100001,'拍卖',julianday('now','localtime')-1,900,'未使用','索尼耳机',2299)",
-                                     "insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt,spname,yuanjia) values (12,100003,'一口价',julianday('now','localtime')-1,199,'未使用','美的电饭煲',499)"})
+        Using h As New Harness(sql:={Headphones, Cooker})
             h.F.TextBox7.Text = "索尼"
             h.Run("Button18_Click")
             Assert.Equal("11", h.F.ListView5.Items.Cast(Of ListViewItem).Single().Text)
@@ -153,7 +154,7 @@ Public Class JobTests
 
     <Fact>
     Sub Mark_sold_flags_the_fixed_price_lot()
-        Using h As New Harness(sql:={"insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt,spname,yuanjia) values (12,100003,'一口价',julianday('now','localtime')-1,199,'未使用','美的电饭煲',499)"})
+        Using h As New Harness(sql:={Cooker})
             h.F.TextBox7.Text = "电饭煲"
             h.Run("Button5_Click")
             h.F.TabControl1.SelectedIndex = 4
@@ -196,7 +197,7 @@ Public Class JobTests
 
     <Fact>
     Sub Product_history_from_a_watched_row()
-        Using h As New Harness(sql:={"insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt,spname,yuanjia) values (11,100001,'拍卖',julianday('now','localtime')-1,900,'未使用','索尼耳机',2299)"})
+        Using h As New Harness(sql:={Headphones})
             h.F.TextBox1.Text = "20000001"
             h.F.TextBox2.Text = "400"
             h.Run("Button2_Click")
@@ -212,7 +213,7 @@ Public Class JobTests
     <Fact>
     Sub Details_show_the_log_and_the_discount()
         Using h As New Harness(sql:={"insert into zgcj (gjc,zgcj,rq) values ('100003',0.5,julianday('now','localtime'))",
-                                     "insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt,spname,yuanjia) values (12,100003,'一口价',julianday('now','localtime')-1,199,'未使用','美的电饭煲',499)"})
+                                     Cooker})
             h.F.TextBox1.Text = "20000001"
             h.F.TextBox2.Text = "400"
             h.Run("Button2_Click")

@@ -3,7 +3,7 @@ Imports System.Web
 
 ''' <summary>The rules, branches and error paths the jobs rest on, through Form1's own members.</summary>
 Public Class RuleTests
-    Shared ReadOnly History As String() = {
+    Friend Shared ReadOnly History As String() = {
         "insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt) values (1,100001,'拍卖',julianday('now','localtime')-1,1000,'未使用')",
         "insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt) values (2,100001,'拍卖',julianday('now','localtime')-2,600,'未使用')",
         "insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt) values (3,100004,'拍卖',julianday('now','localtime')-1,200,'未使用')"}
@@ -23,7 +23,6 @@ Public Class RuleTests
     <Fact>
     Sub Ceiling_rules_of_jszgcj()
         Using h As New Harness(sql:=History)
-            Assert.Equal(700, Ceiling(h, 20000001))
             Assert.Equal(350, Ceiling(h, 20000001, "'索尼',0.5"))
             Assert.Equal(750, Ceiling(h, 20000001, "'100001',750"))
             Assert.Equal(800, Ceiling(h, 20000001, "'耳机',2000"))
