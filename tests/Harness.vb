@@ -54,6 +54,13 @@ Public Class Harness
         GetType(Form1).GetMethod(handler, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(F, {F, EventArgs.Empty})
     End Sub
 
+    ''' <summary>Adds a lot to the watch list with a ceiling, as the user does with Button2.</summary>
+    Public Sub Watch(ByVal pmid As String, ByVal ceiling As String)
+        F.TextBox1.Text = pmid
+        F.TextBox2.Text = ceiling
+        Run("Button2_Click")
+    End Sub
+
     Public Function Field(ByVal name As String) As Object
         Return GetType(Form1).GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(F)
     End Function

@@ -41,9 +41,7 @@ Public Class JobTests
     <Fact>
     Sub Watch_a_lot()
         Using h As New Harness
-            h.F.TextBox1.Text = "20000001"
-            h.F.TextBox2.Text = "400"
-            h.Run("Button2_Click")
+            h.Watch("20000001", "400")
             h.F.TextBox1.Text = "20000002"
             Assert.Equal("", h.F.TextBox2.Text)
             h.F.TextBox2.Text = "50"
@@ -60,9 +58,7 @@ Public Class JobTests
     <Fact>
     Sub Auto_bid_wins_a_lot_in_its_last_seconds()
         Using h As New Harness(prepare:=Sub(s) s.Lots(20000001).EndUtc = Date.UtcNow.AddSeconds(9))
-            h.F.TextBox1.Text = "20000001"
-            h.F.TextBox2.Text = "400"
-            h.Run("Button2_Click")
+            h.Watch("20000001", "400")
             Dim row = h.F.ListView1.Items(0)
             For t = 1 To 20
                 If row.SubItems(5).Text <> "" Then Exit For
@@ -80,9 +76,7 @@ Public Class JobTests
         Using h As New Harness(prepare:=Sub(s) s.Lots(20000002).EndUtc = Date.UtcNow.AddSeconds(1),
                                sql:={"insert into cjj (pmid,spid,pmlx,cjj,syzt) values (20000001,100001,'拍卖',0,'')",
                                      "insert into cjj (pmid,spid,pmlx,cjj,syzt) values (7,100002,'拍卖',90,'使用过')"})
-            h.F.TextBox1.Text = "20000002"
-            h.F.TextBox2.Text = "10"
-            h.Run("Button2_Click")
+            h.Watch("20000002", "10")
             Assert.Equal(1, h.F.ListView7.Items.Count)
             Threading.Thread.Sleep(6500)
             h.Run("Timer1_Tick")
@@ -198,9 +192,7 @@ Public Class JobTests
     <Fact>
     Sub Product_history_from_a_watched_row()
         Using h As New Harness(sql:={Headphones})
-            h.F.TextBox1.Text = "20000001"
-            h.F.TextBox2.Text = "400"
-            h.Run("Button2_Click")
+            h.Watch("20000001", "400")
             h.F.TabControl1.SelectedIndex = 1
             h.F.ListView1.Items(0).Selected = True
             h.Run("Button10_Click")
@@ -214,9 +206,7 @@ Public Class JobTests
     Sub Details_show_the_log_and_the_discount()
         Using h As New Harness(sql:={"insert into zgcj (gjc,zgcj,rq) values ('100003',0.5,julianday('now','localtime'))",
                                      Cooker})
-            h.F.TextBox1.Text = "20000001"
-            h.F.TextBox2.Text = "400"
-            h.Run("Button2_Click")
+            h.Watch("20000001", "400")
             h.F.ListView1.Items(0).SubItems(12).Text = "出价记录"
             h.F.TabControl1.SelectedIndex = 1
             h.F.ListView1.Items(0).Selected = True

@@ -80,11 +80,8 @@ Public Class RuleTests
                                             s.Lots(20000001).EndUtc = Date.UtcNow.AddSeconds(3)
                                             s.Lots(20000002).EndUtc = Date.UtcNow.AddSeconds(3)
                                         End Sub)
-            For Each lot In {"20000001 310", "20000002 81"}
-                h.F.TextBox1.Text = Split(lot)(0)
-                h.F.TextBox2.Text = Split(lot)(1)
-                h.Run("Button2_Click")
-            Next
+            h.Watch("20000001", "310")
+            h.Watch("20000002", "81")
             Outbid(h, 20000001, 320)
             For t = 1 To 15
                 If h.F.ListView1.Items.Count = 0 Then Exit For
@@ -103,9 +100,7 @@ Public Class RuleTests
     <Fact>
     Sub Bid_limit_answer_stops_the_timer()
         Using h As New Harness(bidLimit:=0, prepare:=Sub(s) s.Lots(20000001).EndUtc = Date.UtcNow.AddSeconds(2))
-            h.F.TextBox1.Text = "20000001"
-            h.F.TextBox2.Text = "400"
-            h.Run("Button2_Click")
+            h.Watch("20000001", "400")
             h.F.Timer1.Enabled = True
             For t = 1 To 6
                 If h.F.Label18.Text <> "" Then Exit For
