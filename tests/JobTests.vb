@@ -1,7 +1,6 @@
 ''' <summary>One test a job of shared/jobs.md, driven through Form1's own handlers.</summary>
 Public Class JobTests
     Const Headphones As String = "insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt,spname,yuanjia) values (11,100001,'拍卖',julianday('now','localtime')-1,900,'未使用','索尼耳机',2299)"
-    Const Cooker As String = "insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt,spname,yuanjia) values (12,100003,'一口价',julianday('now','localtime')-1,199,'未使用','美的电饭煲',499)"
 
     <Fact>
     Sub Settings_are_saved_and_read_back()
@@ -80,8 +79,8 @@ Public Class JobTests
             Assert.Equal(1, h.F.ListView7.Items.Count)
             Threading.Thread.Sleep(6500)
             h.Run("Timer1_Tick")
-            Assert.Equal("已添加数据3条", h.F.Label10.Text)
-            Assert.Equal(5L, h.Db("select count(*) from cjj where pmid>20000000"))
+            Assert.Equal("已添加数据4条", h.F.Label10.Text)
+            Assert.Equal(6L, h.Db("select count(*) from cjj where pmid>20000000"))
             Assert.Equal(90.0, h.Db("select lsjj from cjj where pmid=7"))
             Assert.Equal("20000001", h.F.ListView7.Items.Cast(Of ListViewItem).Single().Text)
         End Using
@@ -131,31 +130,37 @@ Public Class JobTests
 
     <Fact>
     Sub History_lists_stored_lots()
-        Using h As New Harness(sql:={Headphones, Cooker})
+        Using h As New Harness(sql:={Headphones})
             h.F.TextBox7.Text = "索尼"
             h.Run("Button18_Click")
             Assert.Equal("11", h.F.ListView5.Items.Cast(Of ListViewItem).Single().Text)
             Assert.Equal("0.39", h.F.ListView5.Items(0).SubItems(4).Text)
-            h.F.TextBox7.Text = "电饭煲"
-            h.Run("Button5_Click")
-            Assert.Equal("12", h.F.ListView5.Items.Cast(Of ListViewItem).Single().Text)
             h.F.ComboBox1.SelectedIndex = 2
-            h.Run("Button5_Click")
+            h.Run("Button18_Click")
             Assert.Equal(0, h.F.ListView5.Items.Count)
             Assert.Contains("没有任何数据符合条件。", h.Boxes.Last())
         End Using
     End Sub
 
     <Fact>
-    Sub Mark_sold_flags_the_fixed_price_lot()
-        Using h As New Harness(sql:={Cooker})
-            h.F.TextBox7.Text = "电饭煲"
-            h.Run("Button5_Click")
+    Sub Fixed_price_history_lists_a_stored_lot_after_its_end_until_marked_sold()
+        Using h As New Harness
+            h.Site.Lots(20000006).EndUtc = Date.UtcNow.AddSeconds(3)
+            h.F.TextBox8.Text = "豆浆机"
+            h.Run("Button14_Click")
+            Threading.Thread.Sleep(h.Site.Lots(20000006).EndUtc - Date.UtcNow + TimeSpan.FromSeconds(1))
+            For Each word In {"20000006", "豆浆机"}
+                h.F.TextBox7.Text = word
+                h.Run("Button5_Click")
+                Assert.Equal("20000006", h.F.ListView5.Items.Cast(Of ListViewItem).Single().Text)
+            Next
             h.F.TabControl1.SelectedIndex = 4
             h.F.ListView5.Items(0).Selected = True
             h.Run("Button7_Click")
-            Assert.Equal(1L, h.Db("select spzt from cjj where pmid=12"))
             Assert.Equal("已标记售出状态记录数：1", h.F.Label17.Text)
+            h.Run("Button5_Click")
+            Assert.Equal(0, h.F.ListView5.Items.Count)
+            Assert.Contains("没有任何数据符合条件。", h.Boxes.Last())
         End Using
     End Sub
 
@@ -204,15 +209,15 @@ Public Class JobTests
 
     <Fact>
     Sub Details_show_the_log_and_the_discount()
-        Using h As New Harness(sql:={"insert into zgcj (gjc,zgcj,rq) values ('100003',0.5,julianday('now','localtime'))",
-                                     Cooker})
+        Using h As New Harness(sql:={"insert into zgcj (gjc,zgcj,rq) values ('100001',0.5,julianday('now','localtime'))",
+                                     Headphones})
             h.Watch("20000001", "400")
             h.F.ListView1.Items(0).SubItems(12).Text = "出价记录"
             h.F.TabControl1.SelectedIndex = 1
             h.F.ListView1.Items(0).Selected = True
             Assert.Equal("出价记录", h.F.TextBox9.Text)
-            h.F.TextBox7.Text = "电饭煲"
-            h.Run("Button5_Click")
+            h.F.TextBox7.Text = "索尼"
+            h.Run("Button18_Click")
             h.F.TabControl1.SelectedIndex = 4
             h.F.ListView5.Items(0).Selected = True
             Assert.Equal("当前设置拍卖折扣：0", h.F.Label16.Text)

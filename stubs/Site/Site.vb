@@ -111,6 +111,7 @@ Public Class Site
                 Return "<html><head><title>夺宝岛</title></head><body>夺宝岛</body></html>"
             Case "paimai.jd.com/json/current/englishquery"
                 If lot Is Nothing Then Return "{""error"":""拍卖不存在""}"
+                If lot.Kind = "一口价" Then Return "{""paimaiId"":" & lot.Id & ",""currentPrice"":""" & lot.Price & """}"
                 Dim bids = String.Join(",", lot.Bids.Select(Function(b) "{""bidTime"":""" & b(0) & """,""userName"":""***" & Right(b(1), 4) & """,""price"":" & b(2) & "}").Reverse())
                 Return "{""price"":" & lot.Price & ",""auctionStatus"":""" & If(lot.Running, 1, 2) & """,""paimaiId"":" & lot.Id & ",""productId"":" & lot.Spid & ",""bidList"":[" & bids & "]}"
             Case "paimai.jd.com/json/current/queryJdPrice"
