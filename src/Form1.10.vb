@@ -11,6 +11,8 @@ Partial Public Class Form1
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         ListView5.Items.Clear()
         Button5.Enabled = False
+        ' The button is enabled again also when the search fails.
+        Try
         Dim j As New Object
         j = CreateObject("adodb.recordset")
         Dim zddd As Long, i As Long
@@ -66,7 +68,7 @@ Partial Public Class Form1
             lvi.Text = j("pmid").Value
             lvi.SubItems.Add("[" & j("syzt").Value & "]" & j("spname").Value)
             ' A zero cjj on an ended lot is looked up through hqcjj for display only. The ratio
-            ' column below still divides the stored cjj.
+            ' column below divides the price shown.
             If j("cjj").Value = 0 And j("pmjssj").Value < Now Then
                 lvi.SubItems.Add(hqcjj(j("pmid").Value, "").jiage)
             Else
@@ -75,7 +77,7 @@ Partial Public Class Form1
             lvi.SubItems.Add(j("yuanjia").Value)
             ' The ratio is final price over list price. For example, cjj 45 and yuanjia 150 give
             ' 0.30.
-            If j("yuanjia").Value > 0 Then lvi.SubItems.Add(Format(j("cjj").Value / j("yuanjia").Value, "0.00")) Else lvi.SubItems.Add("未知")
+            If j("yuanjia").Value > 0 Then lvi.SubItems.Add(Format(lvi.SubItems(2).Text / j("yuanjia").Value, "0.00")) Else lvi.SubItems.Add("未知")
             lvi.SubItems.Add(j("pmjssj").Value)
             lvi.SubItems.Add(j("spid").Value)
             ' The query returns only 一口价 lots, so a null pmz yields an empty cell in this handler.
@@ -93,7 +95,10 @@ Partial Public Class Form1
             ListView5.Items.Add(lvi)
             j.movenext()
         Loop
+        j.Close()
+        Finally
         Button5.Enabled = True
+        End Try
     End Sub
 
     Private Sub ListView2_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView2.SelectedIndexChanged
@@ -111,7 +116,8 @@ Partial Public Class Form1
 
     Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
         ' Flags the first selected lot by its pmid and updates the row in place. A later search no
-        ' longer returns it because of the spzt filter.
+        ' longer returns it because of the spzt filter. With no row selected it does nothing.
+        If ListView5.SelectedItems.Count = 0 Then Exit Sub
         conn.execute("update cjj set spzt=1 where pmid=" & ListView5.SelectedItems(0).SubItems(0).Text)
         ListView5.SelectedItems(0).SubItems(8).Text = "已售出"
         ListView5.SelectedItems(0).ForeColor = System.Drawing.Color.Red
@@ -124,12 +130,12 @@ Partial Public Class Form1
         On Error Resume Next
         Dim i As Integer
         Dim xzsy As Double = 0
-        ' A ListView6 row counts when its column 0 equals this spid and its column 4 date is after
-        ' today. Its column 2 value becomes the discount, the last matching row wins, and no match
-        ' shows 0.
+        ' A ListView6 row counts when its column 0 equals this spid and its column 2 date is today
+        ' or later. Its column 1 value becomes the discount, the last matching row wins, and no
+        ' match shows 0.
         Dim pzgh As Long = ListView5.SelectedItems(0).SubItems(6).Text
         For i = 0 To ListView6.Items.Count - 1
-            If pzgh = Val(ListView6.Items(i).SubItems(0).Text) And Today < ListView6.Items(i).SubItems(4).Text Then xzsy = ListView6.Items(i).SubItems(2).Text
+            If pzgh = Val(ListView6.Items(i).SubItems(0).Text) And Today <= ListView6.Items(i).SubItems(2).Text Then xzsy = ListView6.Items(i).SubItems(1).Text
         Next
         Label16.Text = "当前设置拍卖折扣：" & xzsy
     End Sub

@@ -89,9 +89,11 @@ Partial Public Class Form1
             hok.SubItems.Add(f1)
 
             ListView6.Items.Add(hok)
+            hok2.Close()
 
             hok1.movenext()
         Loop
+        hok1.Close()
 
         TextBox3.Text = ""
         TextBox10.Text = ""
@@ -166,9 +168,11 @@ Partial Public Class Form1
             hok.SubItems.Add(f1)
 
             ListView6.Items.Add(hok)
+            hok2.Close()
 
             hok1.movenext()
         Loop
+        hok1.Close()
 
         TextBox3.Text = ""
         TextBox10.Text = ""
@@ -194,6 +198,7 @@ Partial Public Class Form1
         Else
             TextBox10.Text = ""
         End If
+        rs.Close()
 
     End Sub
 

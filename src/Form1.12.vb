@@ -84,8 +84,10 @@ Partial Public Class Form1
                 If Not (IsDBNull(f2(1).value)) Then lv.SubItems.Add(f2(1).value) Else lv.SubItems.Add("")
                 lv.SubItems.Add(l)
                 ListView6.Items.Add(lv)
+                f2.Close()
                 f.movenext()
             Loop
+            f.Close()
             TabControl1.SelectedIndex = 5
         End If
         ' Label8 is disabled and relabelled even when pmid was 0 and nothing was queued.

@@ -102,8 +102,12 @@ Partial Public Class Form1
                 文字 = 文字 & rs3(2).value & vbTab
                 文字 = 文字 & 最低价 & vbTab & vbCrLf
             End If
+            rs2.Close()
+            rs3.Close()
+            rs4.Close()
             rs1.movenext()
         Loop
+        rs1.Close()
         ' The tab-separated text is written in the system ANSI code page under an .xls name, so a
         ' spreadsheet program can open it.
         File.WriteAllText(Application.StartupPath & "\" & Format(Now, "yyyyMMdd") & "夺宝岛商品历史价格统计表（数据不完整仅供参考）.xls", 文字, System.Text.Encoding.Default)

@@ -111,16 +111,16 @@ Partial Public Class Form1
         Dim rs
         rs = CreateObject("adodb.recordset")
         Dim sszt As Long = conn.State
-        ' Waits on the shared conn until State reports 1 (open), closing it first if it is in
-        ' any other non-zero state, then reopening with connstr.
-        While sszt <> 1
+        ' Unless the shared conn's State reports 1 (open), it is closed first if it is in any
+        ' other non-zero state, then reopened once with connstr.
+        If sszt <> 1 Then
             sszt = conn.State
             If sszt <> 0 Then
                 conn.Close()
             End If
             conn.Open(connstr)
 
-        End While
+        End If
 
         ' Keyset cursor (1) with optimistic locking (3), so the row can be added to or updated
         ' in place.
@@ -353,6 +353,7 @@ Partial Public Class Form1
                     If IsDBNull(rs3("spname").value) = False Then xxx = rs3("spname").value
                     rs("spname").Value = xxx
                 End If
+                rs3.Close()
             End If
             ' Clearing the stored syzt sends the next call for this lot through the full
             ' scrape again.
@@ -361,6 +362,7 @@ Partial Public Class Form1
         End If
         ' spid is read back from the row, so the result matches what was stored.
         hqcjj.spid = rs("spid").Value
+        rs.Close()
         hqcjj.syzt = spname
         hqcjj.spname = xxx
 

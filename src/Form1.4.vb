@@ -9,7 +9,7 @@ Partial Public Class Form1
 #Region "////系统定义函数"
     Public Sub CompactDB(ByVal strDBFileName)
         ' Any failing step is skipped and the next statement still runs, so no error ever reaches
-        ' the caller.
+        ' the caller; only a failed compaction keeps the original file as it is.
         On Error Resume Next
         'strDBFileName 要压缩的数据库的文件名
         Dim objJe, objFSO, obj, strDBFileName2, strTempDB
@@ -20,9 +20,10 @@ Partial Public Class Form1
             objJe = CreateObject("JRO.JetEngine")
             obj = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source="
             ' Jet writes a compacted copy to the name with "New" appended; the original is deleted
-            ' and the copy renamed only after this call returns.
+            ' and the copy renamed only after this call returns without an error.
             objJe.CompactDatabase(obj & strDBFileName2, obj & strTempDB)
             objJe = Nothing
+            If Err.Number <> 0 Then Exit Sub
             objFSO.DeleteFile(strDBFileName2)
             objFSO.MoveFile(strTempDB, strDBFileName2)
             Debug.Print("数据库压缩完毕!")
@@ -50,9 +51,11 @@ Partial Public Class Form1
         ' ago; Jet date subtraction yields days.
         rs.open("select count(*) as sl,avg(cjj) as avg1,max(cjj) as ma,min(cjj) as mi from cjj where cjj>1 and syzt='未使用' and spid=" & cjxx.spid & " and now-pmjssj<" & npm, conn, 1, 1)
         ws = rs("sl").value
+        rs.Close()
         rs = CreateObject("adodb.recordset")
         rs.open("select count(*) as sl,avg(cjj) as avg1,max(cjj) as ma,min(cjj) as mi from cjj where cjj>1 and syzt='维修过' and spid=" & cjxx.spid & " and now-pmjssj<" & npm, conn, 1, 1)
         wx = rs("sl").value
+        rs.Close()
         rs = CreateObject("adodb.recordset")
         ' Counts all recent sales of the product, unused or not, and takes their average and
         ' minimum.
@@ -64,6 +67,7 @@ Partial Public Class Form1
         Else
             jj = 0
         End If
+        rs.Close()
         '计算二手价及历史价
         If CheckBox6.Checked = True Then
             ' The start is the midpoint of average and minimum; for example, jj=200 and minjj=100
@@ -122,6 +126,7 @@ Partial Public Class Form1
             End If
             rs0.movenext()
         Loop
+        rs0.Close()
         If jdj <= 1 Then
             zgcj = zgcj * jdj
         Else
@@ -174,8 +179,8 @@ Partial Public Class Form1
             zgcj = 1
         End If
 
-        ' A result of exactly 0 becomes 1.
-        If zgcj = 0 And zgcj = 0 Then zgcj = 1
+        ' A result of 0 or below becomes 1.
+        If zgcj <= 0 Then zgcj = 1
         ' With more than one recent sale, the bid is capped at their average price.
         If zgcj > jj And jj > 0 And you > 1 Then zgcj = jj
     End Sub

@@ -78,7 +78,8 @@ Partial Public Class Form1
             If word <> "" Then
                 Label7.Text = ""
                 MsgBox("没有找到符合条件的结果。")
-                ' Returns with Timer1 still disabled.
+                ' Switches Timer1 back on before returning, as the end of a scan does.
+                Timer1.Enabled = True
                 Exit Sub
             End If
         End If
@@ -131,8 +132,8 @@ Partial Public Class Form1
             If dom = "" And pmlx = "一口价" Then
                 pmj = hqcjj(vv, "")
 
-                ' jsfb becomes 1 when pmj.cyzg lacks the member-level restriction phrase; this
-                ' branch does not reset it to 0 first.
+                ' jsfb becomes 1 when pmj.cyzg lacks the member-level restriction phrase, else 0.
+                jsfb = 0
                 If InStr(pmj.cyzg, "京东银牌以下级别会员") = 0 Then
                     jsfb = 1
                 End If
@@ -247,6 +248,8 @@ Partial Public Class Form1
                                 kjcjj = 0
 
                             End If
+                            RS1.Close()
+                            RS2.Close()
                             ' Fills in missing names for this product's stored sales from the
                             ' listing title.
                             conn.Execute("update cjj set spname='" & Replace(url2, "'", "''") & "' where spid=" & sp & " and isnull(spname)")

@@ -59,11 +59,12 @@ Partial Public Class Form1
             str = Replace(str, Chr(13) & Chr(10), "")
             ' Finds the value after "pin=" up to the next semicolon. For example,
             ' "a=1;pin=ab%40c;x=2" yields "ab%40c", which decodes to "ab@c". A value at the end
-            ' with no trailing semicolon is taken to the end of the string.
+            ' with no trailing semicolon is taken to the end of the string; without "pin=" the pin
+            ' stays empty.
             wz = InStr(str, "pin=")
-            wz = InStr(wz + 1, str, "=")
+            If wz > 0 Then wz = InStr(wz + 1, str, "=")
             wz2 = InStr(wz + 1, str, ";")
-            If wz2 > wz Then
+            If wz2 > wz And wz > 0 Then
                 sz1(n) = Mid(str, wz + 1, wz2 - wz - 1)
             ElseIf wz2 = 0 And wz > 0 Then
                 sz1(n) = Mid(str, wz + 1)
@@ -75,9 +76,9 @@ Partial Public Class Form1
             ' Same scan for unick, except that sz(n) is cleared first, so a missing delimiter
             ' leaves an empty nickname.
             wz = InStr(str, "unick=")
-            wz = InStr(wz + 1, str, "=")
+            If wz > 0 Then wz = InStr(wz + 1, str, "=")
             wz2 = InStr(wz + 1, str, ";")
-            If wz2 > wz Then
+            If wz2 > wz And wz > 0 Then
                 sz(n) = Mid(str, wz + 1, wz2 - wz - 1)
             Else
                 sz(n) = ""
@@ -158,10 +159,9 @@ Partial Public Class Form1
                 Dim i As Integer, cz As Boolean, item As ListViewItem
                 Dim lsjj As Double, jiage As Double
                 cz = False
-                ' A row counts as a duplicate when its text starts with the new id. An existing
-                ' "123" therefore also blocks a new "12".
+                ' A row counts as a duplicate when its text is the new id.
                 For i = 0 To ListView3.Items.Count - 1
-                    If InStr(ListView3.Items.Item(i).Text, arr(0)) = 1 Then
+                    If ListView3.Items.Item(i).Text = arr(0) Then
                         cz = True
                     End If
                 Next
@@ -176,6 +176,7 @@ Partial Public Class Form1
                     If Not rs.eof Then
                         lsjj = checkdbnull(rs!mi.value, 0)
                     End If
+                    rs.Close()
                     item.Text = arr(0)
                     item.SubItems.Add("[" & cjxx.syzt & "]" & cjxx.spname)
                     item.SubItems.Add(cjxx.yuanjia)
@@ -208,7 +209,7 @@ Partial Public Class Form1
                 Dim lsjj As Double, jiage As Double
                 cz = False
                 For i = 0 To ListView4.Items.Count - 1
-                    If InStr(ListView4.Items.Item(i).Text, arr(0)) = 1 Then
+                    If ListView4.Items.Item(i).Text = arr(0) Then
                         cz = True
                     End If
                 Next
@@ -248,6 +249,7 @@ Partial Public Class Form1
                 If Not rs.eof Then
                     mjja = checkdbnull(rs!mi.value, 0)
                 End If
+                rs.Close()
                 jj = mjja * 0.5
             End If
             If jj < 79 Then jj = jj - 5
@@ -264,7 +266,7 @@ Partial Public Class Form1
         End If
         Dim ii As Integer
         For ii = 0 To (aaa.Items.Count - 1)
-            If InStr(aaa.Items(ii).Text, arr2(0)) = 1 Then
+            If aaa.Items(ii).Text = arr2(0) Then
                 cz2 = True
             End If
         Next

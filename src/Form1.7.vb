@@ -11,7 +11,7 @@ Partial Public Class Form1
     ''' Called with bInvert = 1 to flash the form when a win is first logged or when ipsxbz stops
     ''' the timer.
     ''' </summary>
-    Public Declare Function FlashWindow Lib "user32" (ByVal hwnd As Long, ByVal bInvert As Long) As Long
+    Public Declare Function FlashWindow Lib "user32" (ByVal hwnd As IntPtr, ByVal bInvert As Integer) As Integer
 
     Friend WithEvents Label10 As System.Windows.Forms.Label
     Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
@@ -35,11 +35,12 @@ Partial Public Class Form1
             ' negative once the lot has ended.
             ListView7.Items(n).SubItems(7).Text = DateDiff("s", (Now().AddSeconds(sjc)), xx.pmjssj)
             ' More than 5 seconds after the end, the average of cjj above 1 for rows with the same
-            ' spid and syzt is stored as lsjj on all of them. The row is then dropped.
+            ' spid and syzt (0 when there is none) is stored as lsjj on all of them. The row is
+            ' then dropped.
             If ListView7.Items(n).SubItems(7).Text < -5 Then
                 Dim spid As Long = ListView7.Items(n).SubItems(11).Text
 
-                Dim lsjj As Long = conn.execute("select avg(cjj) from cjj where cjj>1 and spid=" & spid & " and syzt='" & Replace(xx.syzt, "'", "''") & "'")(0).value
+                Dim lsjj As Long = checkdbnull(conn.execute("select avg(cjj) from cjj where cjj>1 and spid=" & spid & " and syzt='" & Replace(xx.syzt, "'", "''") & "'")(0).value, 0)
                 conn.execute("update cjj set lsjjsj=now,lsjj=" & lsjj & " where spid=" & spid & " and syzt='" & Replace(xx.syzt, "'", "''") & "'")
                 ListView7.Items(n).Remove()
 
@@ -52,6 +53,7 @@ Partial Public Class Form1
         If p_id < rst(0).value - 100000 Then
             p_id = rst(0).value - 100000
         End If
+        rst.Close()
         Dim rs As Object = CreateObject("adodb.recordset")
         rst = CreateObject("adodb.recordset")
         rst.Open("select * from cjj where pmid>" & p_id & " order by pmid asc", conn, 1, 1)
@@ -116,6 +118,7 @@ Partial Public Class Form1
         If rst.recordcount = 0 Then
             p_id = 0
         End If
+        rst.Close()
     End Sub
     ''' <summary>
     ''' When fugai is True the file is overwritten; otherwise the text is appended. A CRLF is always
@@ -335,8 +338,8 @@ Partial Public Class Form1
                             FlashWindow(Handle, 1)
 
                             ' The product name, lot page and masked winner name are sent to the
-                            ' notification page as query-string values.
-                            WebBrowser1.Navigate("http://www.notify-host.example/dbd.asp?spname=" & xx.spname & "&pmym=http://paimai.jd.com/" & pmid & "&user=" & Replace(xx.pmz, "*", ""))
+                            ' notification page as URL-encoded query-string values.
+                            WebBrowser1.Navigate("http://www.notify-host.example/dbd.asp?spname=" & HttpUtility.UrlEncode(xx.spname) & "&pmym=http://paimai.jd.com/" & pmid & "&user=" & HttpUtility.UrlEncode(Replace(xx.pmz, "*", "")))
 
 
                         End If

@@ -13,6 +13,8 @@ Partial Public Class Form1
     Private Sub Button18_Click(sender As System.Object, e As System.EventArgs) Handles Button18.Click
         ListView5.Items.Clear()
         Button18.Enabled = False
+        ' The button is enabled again also when the search fails.
+        Try
         Dim tj As Long
         Dim zd As String
         zd = "cjj asc"
@@ -99,7 +101,7 @@ Partial Public Class Form1
             Dim list As New ListViewItem
             list.Text = rs("pmid").value
             ' An empty or null state is taken from hqcjj instead.
-            If IsDBNull(rs("syzt").value) Or rs("syzt").value = "" Then
+            If IsDBNull(rs("syzt").value) OrElse rs("syzt").value = "" Then
                 tempstr2 = hqcjj(rs("pmid").value, "").syzt
             Else
                 tempstr2 = rs("syzt").value
@@ -112,10 +114,11 @@ Partial Public Class Form1
             End If
             list.SubItems.Add(rs("yuanjia").value)
             ' A price of 30 against an original of 100 shows "0.30" and stores it in zhekou for
-            ' that pmid, so later discount filters see it.
+            ' that pmid, so later discount filters see it. The price is the one shown, looked up
+            ' above when the stored one is 0.
             If rs("yuanjia").value > 0 Then
-                list.SubItems.Add(Format(rs("cjj").value / rs("yuanjia").value, "0.00"))
-                conn.execute("update cjj set zhekou='" & Format(rs("cjj").value / rs("yuanjia").value, "0.00") & "' where pmid=" & rs("pmid").value)
+                list.SubItems.Add(Format(list.SubItems(2).Text / rs("yuanjia").value, "0.00"))
+                conn.execute("update cjj set zhekou='" & Format(list.SubItems(2).Text / rs("yuanjia").value, "0.00") & "' where pmid=" & rs("pmid").value)
             Else
                 list.SubItems.Add("未知")
             End If
@@ -152,7 +155,10 @@ Partial Public Class Form1
             ListView5.Items.Add(list)
             rs.movenext()
         Loop
+        rs.Close()
+        Finally
         Button18.Enabled = True
+        End Try
     End Sub
 
 

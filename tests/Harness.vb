@@ -79,7 +79,7 @@ Public Class Harness
         F.Timer1.Enabled = False
         F.Hide()
         Site.Stop()
-        For Each name In Directory.GetFiles(Dir).Where(Function(x) x.EndsWith(".xls") Or x.EndsWith(".mdb") Or x.EndsWith(".ini") Or Path.GetFileName(x).StartsWith("cookie"))
+        For Each name In Directory.GetFiles(Dir).Where(Function(x) x.EndsWith(".xls") Or x.Contains(".mdb") Or x.EndsWith(".ini") Or Path.GetFileName(x).StartsWith("cookie"))
             File.Delete(name)
         Next
     End Sub

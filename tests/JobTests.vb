@@ -77,7 +77,7 @@ Public Class JobTests
                                      "insert into cjj (pmid,spid,pmlx,cjj,syzt) values (7,100002,'拍卖',90,'使用过')"})
             h.Watch("20000002", "10")
             Assert.Equal(1, h.F.ListView7.Items.Count)
-            Threading.Thread.Sleep(6500)
+            Threading.Thread.Sleep(8000)
             h.Run("Timer1_Tick")
             Assert.Equal("已添加数据4条", h.F.Label10.Text)
             Assert.Equal(6L, h.Db("select count(*) from cjj where pmid>20000000"))
@@ -130,11 +130,24 @@ Public Class JobTests
 
     <Fact>
     Sub History_lists_stored_lots()
-        Using h As New Harness(sql:={Headphones})
+        Using h As New Harness(sql:={Headphones,
+                                     "insert into cjj (pmid,spid,pmlx,pmjssj,cjj,spname,yuanjia) values (12,100002,'拍卖',julianday('now','localtime')-1,80,'飞利浦牙刷',399)",
+                                     "insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt,spname) values (13,100003,'拍卖',julianday('now','localtime')-1,150,'未使用','美的电饭煲')",
+                                     "insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt,spname) values (14,100003,'一口价',julianday('now','localtime')-1,150,'未使用','美的电饭煲')"})
             h.F.TextBox7.Text = "索尼"
             h.Run("Button18_Click")
             Assert.Equal("11", h.F.ListView5.Items.Cast(Of ListViewItem).Single().Text)
             Assert.Equal("0.39", h.F.ListView5.Items(0).SubItems(4).Text)
+            ' A row without a usage state is listed; after a row without a list price fails, both
+            ' searches can run again.
+            h.F.TextBox7.Text = "飞利浦"
+            h.Run("Button18_Click")
+            Assert.Equal("12", h.F.ListView5.Items.Cast(Of ListViewItem).Single().Text)
+            h.F.TextBox7.Text = "美的"
+            Assert.ThrowsAny(Of Exception)(Sub() h.Run("Button18_Click"))
+            Assert.ThrowsAny(Of Exception)(Sub() h.Run("Button5_Click"))
+            Assert.True(h.F.Button18.Enabled And h.F.Button5.Enabled)
+            h.F.TextBox7.Text = "索尼"
             h.F.ComboBox1.SelectedIndex = 2
             h.Run("Button18_Click")
             Assert.Equal(0, h.F.ListView5.Items.Count)
@@ -155,6 +168,7 @@ Public Class JobTests
                 Assert.Equal("20000006", h.F.ListView5.Items.Cast(Of ListViewItem).Single().Text)
             Next
             h.F.TabControl1.SelectedIndex = 4
+            h.Run("Button7_Click")
             h.F.ListView5.Items(0).Selected = True
             h.Run("Button7_Click")
             Assert.Equal("已标记售出状态记录数：1", h.F.Label17.Text)
@@ -209,8 +223,10 @@ Public Class JobTests
 
     <Fact>
     Sub Details_show_the_log_and_the_discount()
-        Using h As New Harness(sql:={"insert into zgcj (gjc,zgcj,rq) values ('100001',0.5,julianday('now','localtime'))",
-                                     Headphones})
+        Using h As New Harness(sql:={Headphones})
+            h.F.TextBox3.Text = "100001"
+            h.F.TextBox10.Text = "0.5"
+            h.Run("Button8_Click")
             h.Watch("20000001", "400")
             h.F.ListView1.Items(0).SubItems(12).Text = "出价记录"
             h.F.TabControl1.SelectedIndex = 1
@@ -220,7 +236,7 @@ Public Class JobTests
             h.Run("Button18_Click")
             h.F.TabControl1.SelectedIndex = 4
             h.F.ListView5.Items(0).Selected = True
-            Assert.Equal("当前设置拍卖折扣：0", h.F.Label16.Text)
+            Assert.Equal("当前设置拍卖折扣：0.5", h.F.Label16.Text)
         End Using
     End Sub
 End Class

@@ -28,6 +28,7 @@ Public Class RuleTests
             Assert.Equal(800, Ceiling(h, 20000001, "'耳机',2000"))
             Assert.Equal(441, Ceiling(h, 20000003))
             Assert.Equal(104, Ceiling(h, 20000005))
+            Assert.Equal(1, Ceiling(h, 20000002))
             h.F.CheckBox7.Checked = False
             Assert.Equal(1, Ceiling(h, 20000001))
         End Using
@@ -57,7 +58,10 @@ Public Class RuleTests
 
     <Fact>
     Sub Addpm_routes_by_ceiling_fills_the_automatic_one_and_skips_duplicates()
-        Using h As New Harness(prepare:=Sub(s) s.Lots(20000002).Retail = 2000)
+        Using h As New Harness(prepare:=Sub(s)
+                                            s.Lots(20000002).Retail = 2000
+                                            s.Lots(20000005).Retail = 0
+                                        End Sub)
             h.F.CheckBox4.Checked = True
             Dim x = h.F.hqcjj(20000002, "")
             h.F.addpm("20000002 0 80 1", x, "", "拍卖")
@@ -67,6 +71,8 @@ Public Class RuleTests
             Assert.Equal(Drawing.Color.Gray, row.ForeColor)
             h.F.addpm("20000001 0 300 1", h.F.hqcjj(20000001, ""), "", "拍卖")
             Assert.Equal("230", h.F.ListView7.Items(0).SubItems(2).Text)
+            h.F.addpm("20000005 0 120 1", h.F.hqcjj(20000005, ""), "", "拍卖")
+            Assert.Equal("0", h.F.ListView7.Items(1).SubItems(2).Text)
             h.F.addpm("20000002 1 80 1", x, "索尼", "拍卖")
             h.F.addpm("20000002 1 80 1", x, "索尼", "拍卖")
             Assert.Equal(1, h.F.ListView3.Items.Count)
@@ -143,6 +149,8 @@ Public Class RuleTests
             h.Run("Button14_Click")
             h.F.TextBox5.Text = "没有这种商品"
             h.Run("Button11_Click")
+            Assert.True(h.F.Timer1.Enabled)
+            h.F.Timer1.Enabled = False
             h.F.TextBox6.Text = "100"
             h.Run("Button12_Click")
             h.F.TextBox7.Text = "没有"

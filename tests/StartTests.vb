@@ -1,7 +1,9 @@
 Public Class StartTests
     <Fact>
     Sub Start_reads_settings_rules_accounts_and_site_clock()
-        Using h As New Harness(sql:={"insert into zgcj (gjc,zgcj,rq) values ('100001',800,julianday('now'))"})
+        ' A compacted copy left by an earlier start makes the compaction fail: the database stays.
+        Using h As New Harness(sql:={"vacuum into '" & Path.Combine(Application.StartupPath, "dbd.mdbNew") & "'",
+                                     "insert into zgcj (gjc,zgcj,rq) values ('100001',800,julianday('now'))"})
             Assert.True(h.F.CheckBox3.Checked)
             Assert.False(h.F.CheckBox1.Checked)
             Assert.Equal(0, h.F.ComboBox2.SelectedIndex)
