@@ -114,7 +114,6 @@ Partial Public Class Form1
         ' Unless the shared conn's State reports 1 (open), it is closed first if it is in any
         ' other non-zero state, then reopened once with connstr.
         If sszt <> 1 Then
-            sszt = conn.State
             If sszt <> 0 Then
                 conn.Close()
             End If
