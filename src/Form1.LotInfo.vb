@@ -4,12 +4,12 @@ Partial Public Class Form1
     Function hqcjj(ByVal dealId As Long, Optional ByVal cookie As String = "") As xx
         On Error Resume Next
         Dim pp As String
-        Dim xxx As String
+        Dim spname As String
         Dim xc As String
         pp = ""
         xc = ""
-        xxx = ""
-        Dim spname As String
+        spname = ""
+        Dim syzt As String
         Dim gxsj As String
         Dim xt As String
         Dim fjqdstr As String
@@ -36,11 +36,11 @@ Partial Public Class Form1
         ' A zero dealId returns the defaults set above without touching the network or the
         ' database.
         If dealId = 0 Then Return hqcjj
-        Dim sql As String
-        sql = "http://paimai.jd.com/json/current/englishquery?skuId=0&start=0&end=24&paimaiId=" & dealId
+        Dim url As String
+        url = "http://paimai.jd.com/json/current/englishquery?skuId=0&start=0&end=24&paimaiId=" & dealId
         ' The code that follows parses pp as the JSON reply for this lot, sent with the
         ' caller's cookie.
-        Call xmlpost(sql, "", pp, cookie)
+        Call xmlpost(url, "", pp, cookie)
         ' A reply that contains "html" is treated as a page rather than JSON, so the defaults
         ' are returned with zt still 0.
         If InStr(pp, "html") > 0 Then Return hqcjj
@@ -124,17 +124,16 @@ Partial Public Class Form1
         ' Keyset cursor (1) with optimistic locking (3), so the row can be added to or updated
         ' in place.
         rs.Open("select * from cjj where pmid=" & dealId, conn, 1, 3)
-        ' A new row leaves spname empty, which forces the full page scrape below. In this
-        ' method spname carries the usage state (syzt), while xxx carries the product name.
+        ' A new row leaves syzt empty, which forces the full page scrape below.
         If rs.RecordCount = 0 Then
             rs.AddNew()
-            spname = ""
+            syzt = ""
         Else
             If IsDBNull(rs("bzwg").Value) = False Then hqcjj.bzwg = rs("bzwg").Value
             If IsDBNull(rs("fjqd").Value) = False Then hqcjj.fjqd = rs("fjqd").Value
             If IsDBNull(rs("pmjssj").Value) = False Then hqcjj.pmjssj = rs("pmjssj").Value
 
-            If IsDBNull(rs("spname").Value) = False Then xxx = rs("spname").Value
+            If IsDBNull(rs("spname").Value) = False Then spname = rs("spname").Value
             If IsDBNull(rs("yuanjia").Value) = False Then hqcjj.yuanjia = rs("yuanjia").Value
             If IsDBNull(rs("pmlx").Value) = False Then hqcjj.pmlx = rs("pmlx").Value
             ' The stored cjj is used as the price only for fixed-price lots (一口价). For
@@ -144,10 +143,10 @@ Partial Public Class Form1
             ' A non-empty stored syzt marks a lot that was scraped before, so the full scrape
             ' is skipped. zdjj is set to 1 but can still be overwritten from the page.
             If rs("syzt").Value <> "" Then
-                spname = rs("syzt").Value
+                syzt = rs("syzt").Value
                 hqcjj.zdjj = 1
             Else
-                spname = ""
+                syzt = ""
             End If
         End If
 
@@ -163,8 +162,8 @@ Partial Public Class Form1
 
         ' The second fetch is the lot's HTML page. Everything below is cut out of it by text
         ' markers.
-        sql = "http://paimai.jd.com/" & dealId
-        Call xmlpost(sql, "", pp, cookie)
+        url = "http://paimai.jd.com/" & dealId
+        Call xmlpost(url, "", pp, cookie)
         ' The participation requirement is the text between the next "> and the next <. An
         ' escaped &gt; is turned back into >.
         st = InStr(pp, "参与资格")
@@ -185,7 +184,7 @@ Partial Public Class Form1
         If ed > 0 Then hqcjj.zgjj = Val(Mid(pp, st + 1, ed - st - 1))
         ' The full scrape runs only when no usage state was stored. Previously scraped lots go
         ' to the Else branch at the end.
-        If spname = "" Then
+        If syzt = "" Then
 
             ' The first lowercase "i" after "useIcon ui" is the one in "ui", because InStr is
             ' case-sensitive here and "Icon" has a capital I. The digit after it is mapped, so
@@ -193,14 +192,14 @@ Partial Public Class Form1
             st = InStr(pp, "useIcon ui")
             If st > 0 Then
                 st = InStr(st + 1, pp, "i")
-                spname = Mid(pp, st + 1, 1)
-                Select Case Val(spname)
+                syzt = Mid(pp, st + 1, 1)
+                Select Case Val(syzt)
                     Case 1
-                        spname = "未使用"
+                        syzt = "未使用"
                     Case 2
-                        spname = "使用过"
+                        syzt = "使用过"
                     Case 3
-                        spname = "维修过"
+                        syzt = "维修过"
                 End Select
                 If hqcjj.spid = 0 Then
                     st = InStr(pp, "productId")
@@ -217,7 +216,7 @@ Partial Public Class Form1
                 ed = InStr(st + 1, pp, """")
                 ' The product name is taken from the quoted title attribute after
                 ' intro_detail.
-                xxx = Mid(pp, st + 1, ed - st - 1)
+                spname = Mid(pp, st + 1, ed - st - 1)
                 st = InStr(pp, "deal.beijianId")
                 st = InStr(st + 1, pp, ":")
                 st = InStr(st + 1, pp, """")
@@ -249,8 +248,6 @@ Partial Public Class Form1
                     ed = InStr(st + 1, response, """")
                     hqcjj.scjg = Mid(response, st + 1, ed - st - 1)
                 End If
-                Dim dj1 As String
-                dj1 = ""
                 st = InStr(pp, "一口价:")
                 If st > 0 Then
                     st = InStr(st + 1, pp, "em>")
@@ -316,9 +313,9 @@ Partial Public Class Form1
                 ' The full scrape writes every gathered field back to the row. sfgm is reset
                 ' to "未知" each time.
                 rs("pmlx").Value = hqcjj.pmlx
-                rs("syzt").Value = spname
+                rs("syzt").Value = syzt
                 rs("spzt").Value = hqcjj.zt
-                rs("spname").Value = xxx
+                rs("spname").Value = spname
                 rs("bzwg").Value = hqcjj.bzwg
                 rs("yuanjia").Value = hqcjj.yuanjia
                 rs("fjqd").Value = hqcjj.fjqd
@@ -329,7 +326,7 @@ Partial Public Class Form1
                 rs("lrsj").Value = Now()
 
                 rs("zhekou").value = hqcjj.zhekou
-                rs("spname").Value = xxx
+                rs("spname").Value = spname
                 rs("beijianid").Value = xt
                 rs("sfgm").Value = "未知"
                 rs.Update()
@@ -348,9 +345,9 @@ Partial Public Class Form1
                 ' row is only read.
                 rs3.Open("select spname from cjj where spid=" & hqcjj.spid, conn, 1, 1)
                 If Not rs3.EOF Then
-                    If xxx = Nothing Then xxx = ""
-                    If IsDBNull(rs3("spname").value) = False Then xxx = rs3("spname").value
-                    rs("spname").Value = xxx
+                    If spname = Nothing Then spname = ""
+                    If IsDBNull(rs3("spname").value) = False Then spname = rs3("spname").value
+                    rs("spname").Value = spname
                 End If
                 rs3.Close()
             End If
@@ -362,8 +359,8 @@ Partial Public Class Form1
         ' spid is read back from the row, so the result matches what was stored.
         hqcjj.spid = rs("spid").Value
         rs.Close()
-        hqcjj.syzt = spname
-        hqcjj.spname = xxx
+        hqcjj.syzt = syzt
+        hqcjj.spname = spname
 
         ' zdjj is kept at 1 or more, including when the page gave 0 or a negative value.
         If hqcjj.zdjj <= 0 Then hqcjj.zdjj = 1
