@@ -8,14 +8,14 @@ Partial Public Class Form1
     Friend WithEvents Button14 As System.Windows.Forms.Button
 
     ''' <summary>
-    ''' Rows are removed while indexing forward, so pmid counts removals so far; the For bound is
-    ''' fixed at the starting count, and i - pmid always reaches the next unvisited row. Example:
+    ''' Rows are removed while indexing forward, so removed counts the rows taken out; the For bound is
+    ''' fixed at the starting count, and i - removed always reaches the next unvisited row. Example:
     ''' with rows A, B, C and A moved, i=1 reads index 0, which is now B.
     ''' </summary>
     Public Sub zlpmlb()
         '整理排卖列表
         Dim str As String
-        Dim pmid As Integer
+        Dim removed As Integer
         With ListView1
             For i = 0 To .Items.Count - 1
                 Dim tf As Boolean = False
@@ -23,37 +23,37 @@ Partial Public Class Form1
                 ' this row stays in ListView1.
                 For I1 = 0 To ListView2.Items.Count - 1
                     '匹配拍卖列表中与竞拍列表相同的id
-                    If InStr(ListView2.Items(I1).Text, ListView1.Items(i - pmid).Text) = 1 Then tf = True
+                    If InStr(ListView2.Items(I1).Text, ListView1.Items(i - removed).Text) = 1 Then tf = True
                 Next
                 ' Column 5 holds the status text; a row moves only when it mentions both a final
                 ' price and failure.
-                str = ListView1.Items(i - pmid).SubItems(5).Text
+                str = ListView1.Items(i - removed).SubItems(5).Text
                 '匹配成交列表
                 If (InStr(str, "成交价") > 0 And InStr(str, "失败") > 0 And tf = False) Then
                     Dim li As New ListViewItem
-                    li.Text = ListView1.Items(i - pmid).Text
-                    li.SubItems.Add(ListView1.Items(i - pmid).SubItems(1).Text)
-                    li.SubItems.Add(ListView1.Items(i - pmid).SubItems(2).Text)
-                    li.SubItems.Add(ListView1.Items(i - pmid).SubItems(3).Text)
-                    li.SubItems.Add(ListView1.Items(i - pmid).SubItems(4).Text)
-                    li.SubItems.Add(ListView1.Items(i - pmid).SubItems(5).Text)
-                    li.SubItems.Add(ListView1.Items(i - pmid).SubItems(6).Text)
-                    li.SubItems.Add(ListView1.Items(i - pmid).SubItems(7).Text)
-                    li.SubItems.Add(ListView1.Items(i - pmid).SubItems(8).Text)
-                    li.SubItems.Add(ListView1.Items(i - pmid).SubItems(9).Text)
-                    li.SubItems.Add(ListView1.Items(i - pmid).SubItems(10).Text)
-                    li.SubItems.Add(ListView1.Items(i - pmid).SubItems(11).Text)
-                    li.SubItems.Add(ListView1.Items(i - pmid).SubItems(12).Text)
-                    li.SubItems.Add(ListView1.Items(i - pmid).SubItems(13).Text)
+                    li.Text = ListView1.Items(i - removed).Text
+                    li.SubItems.Add(ListView1.Items(i - removed).SubItems(1).Text)
+                    li.SubItems.Add(ListView1.Items(i - removed).SubItems(2).Text)
+                    li.SubItems.Add(ListView1.Items(i - removed).SubItems(3).Text)
+                    li.SubItems.Add(ListView1.Items(i - removed).SubItems(4).Text)
+                    li.SubItems.Add(ListView1.Items(i - removed).SubItems(5).Text)
+                    li.SubItems.Add(ListView1.Items(i - removed).SubItems(6).Text)
+                    li.SubItems.Add(ListView1.Items(i - removed).SubItems(7).Text)
+                    li.SubItems.Add(ListView1.Items(i - removed).SubItems(8).Text)
+                    li.SubItems.Add(ListView1.Items(i - removed).SubItems(9).Text)
+                    li.SubItems.Add(ListView1.Items(i - removed).SubItems(10).Text)
+                    li.SubItems.Add(ListView1.Items(i - removed).SubItems(11).Text)
+                    li.SubItems.Add(ListView1.Items(i - removed).SubItems(12).Text)
+                    li.SubItems.Add(ListView1.Items(i - removed).SubItems(13).Text)
                     ListView2.Items.Add(li)
                     ' Per-subitem colours apply only with UseItemStyleForSubItems off; only
                     ' columns 3 and 8 keep the source row's colour.
                     ListView2.Items(ListView2.Items.Count - 1).UseItemStyleForSubItems = False
-                    ListView2.Items(ListView2.Items.Count - 1).SubItems(3).ForeColor = .Items(i - pmid).SubItems(3).ForeColor
-                    ListView2.Items(ListView2.Items.Count - 1).SubItems(8).ForeColor = .Items(i - pmid).SubItems(8).ForeColor
-                    ' Remove shifts later rows up by one, which the pmid increment below offsets.
-                    .Items(i - pmid).Remove()
-                    pmid = pmid + 1
+                    ListView2.Items(ListView2.Items.Count - 1).SubItems(3).ForeColor = .Items(i - removed).SubItems(3).ForeColor
+                    ListView2.Items(ListView2.Items.Count - 1).SubItems(8).ForeColor = .Items(i - removed).SubItems(8).ForeColor
+                    ' Remove shifts later rows up by one, which the removed increment below offsets.
+                    .Items(i - removed).Remove()
+                    removed = removed + 1
                 End If
             Next
         End With
