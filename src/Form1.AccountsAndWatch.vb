@@ -13,7 +13,7 @@ Partial Public Class Form1
     ''' Current account slot, kept in 0 to 4 by the Mod 5 in dqzh. It is reset to 0 when dqzh is
     ''' called with csh set.
     ''' </summary>
-    Dim p_1 As Long
+    Dim p_account As Long
 
     Friend WithEvents WebBrowser1 As System.Windows.Forms.WebBrowser
     Friend WithEvents ListView4 As System.Windows.Forms.ListView
@@ -22,14 +22,14 @@ Partial Public Class Form1
     ''' <summary>
     ''' Reads one cookie file per slot, extracts and URL-decodes the pin and unick values, and
     ''' fetches the grade once per pin. It then shows every slot's grade text in the window title.
-    ''' If qiehuan is set, it moves p_1 to the next slot that has a cookie.
+    ''' If qiehuan is set, it moves p_account to the next slot that has a cookie.
     ''' </summary>
     Sub dqzh(ByVal qiehuan As Boolean, ByVal csh As Boolean)
         Dim sz(4) As String, sz1(4) As String
         Dim re As String, n As Long, s As String, gg As String
-        Dim str As String, tmp As String, wz As Integer, wz2 As Integer
+        Dim str As String, wz As Integer, wz2 As Integer
         gg = ""
-        If csh Then p_1 = 0
+        If csh Then p_account = 0
         s = ""
         n = 0
 
@@ -54,7 +54,6 @@ Partial Public Class Form1
                 sw = File.Create(s)
                 sw.Close()
             End If
-            tmp = Replace(s, Application.StartupPath & "\", "")
             str = IO.File.ReadAllText(s)
             str = Replace(str, Chr(13) & Chr(10), "")
             ' Finds the value after "pin=" up to the next semicolon. For example,
@@ -132,15 +131,15 @@ Partial Public Class Form1
         gg = Replace(gg, ",,", ",")
         Dim j As Long
 
-        ' With qiehuan set, steps p_1 cyclically, for example 4 to 0, until a slot with a cookie
-        ' is found. The loop stops after six passes if every slot is empty.
+        ' With qiehuan set, steps p_account cyclically, for example 4 to 0, until a slot with a
+        ' cookie is found. The loop stops after six passes if every slot is empty.
         Do
             If qiehuan Then
-                p_1 = p_1 + 1
-                p_1 = p_1 Mod 5
+                p_account = p_account + 1
+                p_account = p_account Mod 5
             End If
             j = j + 1
-        Loop Until p_cookies(p_1) <> "" Or j > 5
+        Loop Until p_cookies(p_account) <> "" Or j > 5
         s = Split(Application.ProductVersion, ".")(0) & "." & Split(Application.ProductVersion, ".")(1)
 
         Text = Application.ProductName & s & gg
@@ -157,7 +156,7 @@ Partial Public Class Form1
                 Dim arr() As String
                 arr = Split(s)
                 Dim i As Integer, cz As Boolean, item As ListViewItem
-                Dim lsjj As Double, jiage As Double
+                Dim lsjj As Double
                 cz = False
                 ' A row counts as a duplicate when its text is the new id.
                 For i = 0 To ListView3.Items.Count - 1
@@ -172,7 +171,7 @@ Partial Public Class Form1
                     rs = CreateObject("adodb.recordset")
                     ' Looks up the lowest recorded positive lsjj for this spid and syzt.
                     ' Apostrophes in syzt are doubled so they stay inside the SQL literal.
-                    rs.Open("select min(lsjj) as mi from cjj where lsjj>0 and spid=" & CLng(cjxx.spid) & "and syzt='" & Replace(cjxx.syzt, "'", "''") & "'", conn, 1, 1)
+                    rs.Open("select min(lsjj) as mi from cjj where lsjj>0 and spid=" & cjxx.spid & "and syzt='" & Replace(cjxx.syzt, "'", "''") & "'", conn, 1, 1)
                     If Not rs.eof Then
                         lsjj = checkdbnull(rs!mi.value, 0)
                     End If
@@ -206,7 +205,6 @@ Partial Public Class Form1
                 Dim arr() As String
                 arr = Split(s)
                 Dim i As Integer, cz As Boolean, item As ListViewItem
-                Dim lsjj As Double, jiage As Double
                 cz = False
                 For i = 0 To ListView4.Items.Count - 1
                     If ListView4.Items.Item(i).Text = arr(0) Then
@@ -245,7 +243,7 @@ Partial Public Class Form1
                 Dim rs
                 Dim mjja As Long
                 rs = CreateObject("adodb.recordset")
-                rs.Open("select min(cjj) as mi from cjj where cjj>1 and spid=" & CLng(cjxx.spid), conn, 1, 1)
+                rs.Open("select min(cjj) as mi from cjj where cjj>1 and spid=" & cjxx.spid, conn, 1, 1)
                 If Not rs.eof Then
                     mjja = checkdbnull(rs!mi.value, 0)
                 End If
@@ -255,18 +253,18 @@ Partial Public Class Form1
             If jj < 79 Then jj = jj - 5
             If jj < 0 Then jj = 0
         End If
-        Dim cz2 As Boolean, item2 As ListViewItem, aaa
+        Dim cz2 As Boolean, item2 As ListViewItem, targetList
         cz2 = False
         ' Rows whose positive limit is above the current price go to ListView1; all others go to
         ' ListView7. A limit of 45 against a current price of 30 lands in ListView1.
         If jj > cjxx.dqjg And jj > 0 Then
-            aaa = ListView1
+            targetList = ListView1
         Else
-            aaa = ListView7
+            targetList = ListView7
         End If
         Dim ii As Integer
-        For ii = 0 To (aaa.Items.Count - 1)
-            If aaa.Items(ii).Text = arr2(0) Then
+        For ii = 0 To (targetList.Items.Count - 1)
+            If targetList.Items(ii).Text = arr2(0) Then
                 cz2 = True
             End If
         Next
@@ -286,9 +284,9 @@ Partial Public Class Form1
             item2.SubItems.Add(cjxx.spid)
             item2.SubItems.Add("")
             item2.SubItems.Add("0")
-            aaa.Items.Add(item2)
+            targetList.Items.Add(item2)
             ' Gray marks rows whose limit was not typed in, meaning it was derived or is zero.
-            If Val(arr2(1)) = 0 Then aaa.items(aaa.items.count - 1).forecolor = Color.Gray
+            If Val(arr2(1)) = 0 Then targetList.items(targetList.items.count - 1).forecolor = Color.Gray
         End If
     End Sub
     ''' <summary>
@@ -302,13 +300,13 @@ Partial Public Class Form1
         End If
         Dim cjxx As xx
         cjxx = hqcjj(Val(TextBox1.Text), "")
-        Dim ddd As Long
-        ddd = 0
-        ' ddd becomes the fourth field: 1 when cyzg lacks the marker text, otherwise 0.
+        Dim dj As Long
+        dj = 0
+        ' dj becomes the fourth field: 1 when cyzg lacks the marker text, otherwise 0.
         If InStr(cjxx.cyzg, "京东银牌以下级别会员") = 0 Then
-            ddd = 1
+            dj = 1
         End If
-        If Val(TextBox1.Text) <> 0 Then addpm(Val(TextBox1.Text) & " " & TextBox2.Text & " " & CLng(cjxx.dqjg) & " " & ddd & " " & cjxx.pmjssj, cjxx, "", "拍卖")
+        If Val(TextBox1.Text) <> 0 Then addpm(Val(TextBox1.Text) & " " & TextBox2.Text & " " & CLng(cjxx.dqjg) & " " & dj & " " & cjxx.pmjssj, cjxx, "", "拍卖")
         Label8.Enabled = False
         Label8.Text = "正在抢拍..."
     End Sub

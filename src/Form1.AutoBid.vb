@@ -143,7 +143,7 @@ Partial Public Class Form1
     Sub qp(ByVal pmid As Long, ByVal zxcjjg As Long, ByRef cjcs As Long, ByRef cjcg As Boolean, ByVal xx As xx)
         Dim sc As String = ""
         cjcg = False
-        xmlpost("http://paimai.jd.com/services/bid.action?paimaiId=" & pmid & "&price=" & (xx.dqjg + xx.zdjj), "", sc, p_cookies(p_1))
+        xmlpost("http://paimai.jd.com/services/bid.action?paimaiId=" & pmid & "&price=" & (xx.dqjg + xx.zdjj), "", sc, p_cookies(p_account))
         If InStr(sc, "出价成功") > 0 Then
             cjcg = True
             cjcs = cjcs + 1

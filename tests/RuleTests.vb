@@ -129,9 +129,9 @@ Public Class RuleTests
             Assert.EndsWith(" <1>jd_tester01(金牌会员)<3>jd_tester02(银牌会员)", h.F.Text)
             Assert.Equal("另wxyz", CType(h.Field("p_nick"), String())(2))
             h.F.dqzh(True, False)
-            Assert.Equal(2L, h.Field("p_1"))
+            Assert.Equal(2L, h.Field("p_account"))
             h.F.dqzh(True, False)
-            Assert.Equal(0L, h.Field("p_1"))
+            Assert.Equal(0L, h.Field("p_account"))
         End Using
     End Sub
 
