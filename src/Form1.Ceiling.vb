@@ -37,14 +37,9 @@ Partial Public Class Form1
     '计算价格
     Sub jszgcj(ByVal pmid As Long, ByRef zgcj As Long, ByRef cjxx As xx, ByRef jj As Long)
         cjxx = hqcjj(pmid, "")
-        Dim cjj As Long = cjxx.spid
-        Dim yuanjia As Long = cjxx.yuanjia
         zgcj = 0
         Dim rs
-        If yuanjia > 0 Then cjj = yuanjia
-        Dim xs As Double = 1
         Dim npm As Long = 30
-        Dim jzpm As Long = 0
         Dim wx, you, ws, minjj As Long
         rs = CreateObject("adodb.recordset")
         ' Counts unused sales of the same product whose auction ended fewer than npm (30) days
