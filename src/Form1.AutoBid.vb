@@ -57,7 +57,6 @@ Partial Public Class Form1
         Dim rs As Object = CreateObject("adodb.recordset")
         rst = CreateObject("adodb.recordset")
         rst.Open("select * from cjj where pmid>" & p_id & " order by pmid asc", conn, 1, 1)
-        Dim sql As String = ""
         Dim i, ii As Long
         ' zjs reaches 0 only when every watched lot has more than 60 seconds left, or when the
         ' list is empty. Only then does the id scan below run.
@@ -78,9 +77,7 @@ Partial Public Class Form1
             ' rst is never advanced, so ii steps through consecutive ids from the first stored
             ' pmid above p_id plus the counter d.
             ii = rst("pmid").value + d
-            Dim ik As Long = rs.State
-
-            If ik <> 0 Then rs.Close()
+            If rs.State <> 0 Then rs.Close()
             rs.Open("select * from cjj where pmid=" & ii, conn, 1, 3)
             ' Only ids that have no row in cjj are looked up through hqcjj.
             If rs.recordcount = 0 Then
@@ -108,8 +105,7 @@ Partial Public Class Form1
                 i = i + 1
             End If
             d = d + 1
-            ik = rs.State
-            If ik <> 0 Then rs.Close()
+            If rs.State <> 0 Then rs.Close()
         Loop
         ' The next call resumes from the last id probed.
         If ii > 0 Then
@@ -169,7 +165,6 @@ Partial Public Class Form1
         Dim zxcjjg As Long
         Dim pmz As String
         Dim zjpmzz As String
-        Dim nick As String
         ' Starts at the row count and loses one for each lot that is outside the bidding
         ' conditions. Zero means no lot is currently a bidding candidate.
         Dim zjs As Integer = ListView1.Items.Count
@@ -196,7 +191,6 @@ Partial Public Class Form1
                 ' ceiling above dqjg + zdjj. The number of qp calls this tick must stay below the
                 ' ComboBox2 value.
                 jc = i < Val(ComboBox2.Text) And sc < 12 And zxcjjg > xx.dqjg + xx.zdjj And CheckBox3.Checked And sc > -5
-                Dim aa As Boolean = sc < 12 And zxcjjg > xx.dqjg + xx.zdjj And CheckBox3.Checked And sc > -5
                 ' A bid also requires the form caption to contain "<".
                 If (jc Or yb) And InStr(Me.Text, "<") > 0 Then
                     i = i + 1
@@ -281,7 +275,6 @@ Partial Public Class Form1
                     conn.execute("update cjj set lsjjsj=now,lsjj=" & lsjj & " where spid=" & spid & " and syzt='" & Replace(xx.syzt, "'", "''") & "'")
 
                     zjpmzz = Replace(xx.pmz, "*", "")
-                    nick = ""
                     Dim cg As Boolean = False
                     ' The win test is a suffix match. With pmz "***e123", zjpmzz is "e123", and a
                     ' p_nick entry "alice123" is longer and ends with it, so cg becomes True.
@@ -293,10 +286,6 @@ Partial Public Class Form1
                         End If
                     Next
 
-
-                    If nick = "" Then
-                        nick = xx.pmzid
-                    End If
                     ListView1.Items(d).SubItems(8).Text = zjpmzz
                     ListView1.Items(d).UseItemStyleForSubItems = False
 
