@@ -13,8 +13,8 @@ Partial Public Class Form1
         Button5.Enabled = False
         ' The button is enabled again also when the search fails.
         Try
-        Dim j As New Object
-        j = CreateObject("adodb.recordset")
+        Dim rs
+        rs = CreateObject("adodb.recordset")
         Dim zddd As Long, i As Long
         Dim sort As String = "lrsj desc"
         ' SelectedIndex is shifted down by one, so the first entry (index 0) gives -1 and keeps
@@ -56,35 +56,35 @@ Partial Public Class Form1
 
         ' Cursor type 1 (keyset) with lock type 1 (read-only) makes recordcount return the real
         ' row count.
-        j.open(sql, conn, 1, 1)
-        If j.recordcount = 0 Then MsgBox("没有任何数据符合条件。")
+        rs.open(sql, conn, 1, 1)
+        If rs.recordcount = 0 Then MsgBox("没有任何数据符合条件。")
         i = 0
-        Dim sybl As Long
+        Dim zt As Long
         Dim ztwz As String
         Dim lvi As ListViewItem
-        Do While Not j.eof And i < zddd
+        Do While Not rs.eof And i < zddd
             i += 1
             lvi = New ListViewItem
-            lvi.Text = j("pmid").Value
-            lvi.SubItems.Add("[" & j("syzt").Value & "]" & j("spname").Value)
+            lvi.Text = rs("pmid").Value
+            lvi.SubItems.Add("[" & rs("syzt").Value & "]" & rs("spname").Value)
             ' A zero cjj on an ended lot is looked up through hqcjj for display only. The ratio
             ' column below divides the price shown.
-            If j("cjj").Value = 0 And j("pmjssj").Value < Now Then
-                lvi.SubItems.Add(hqcjj(j("pmid").Value, "").jiage)
+            If rs("cjj").Value = 0 And rs("pmjssj").Value < Now Then
+                lvi.SubItems.Add(hqcjj(rs("pmid").Value, "").jiage)
             Else
-                lvi.SubItems.Add(j("cjj").Value)
+                lvi.SubItems.Add(rs("cjj").Value)
             End If
-            lvi.SubItems.Add(j("yuanjia").Value)
+            lvi.SubItems.Add(rs("yuanjia").Value)
             ' The ratio is final price over list price. For example, cjj 45 and yuanjia 150 give
             ' 0.30.
-            If j("yuanjia").Value > 0 Then lvi.SubItems.Add(Format(lvi.SubItems(2).Text / j("yuanjia").Value, "0.00")) Else lvi.SubItems.Add("未知")
-            lvi.SubItems.Add(j("pmjssj").Value)
-            lvi.SubItems.Add(j("spid").Value)
+            If rs("yuanjia").Value > 0 Then lvi.SubItems.Add(Format(lvi.SubItems(2).Text / rs("yuanjia").Value, "0.00")) Else lvi.SubItems.Add("未知")
+            lvi.SubItems.Add(rs("pmjssj").Value)
+            lvi.SubItems.Add(rs("spid").Value)
             ' The query returns only 一口价 lots, so a null pmz yields an empty cell in this handler.
-            If Not IsDBNull(j("pmz").Value) Then lvi.SubItems.Add(j("pmz").Value) Else If j("pmlx").Value = "一口价" Then lvi.SubItems.Add("") Else lvi.SubItems.Add(hqcjj(j("pmid").Value, "").pmzid)
-            If Not IsDBNull(j("spzt").Value) Then sybl = j("spzt").Value Else sybl = 0
+            If Not IsDBNull(rs("pmz").Value) Then lvi.SubItems.Add(rs("pmz").Value) Else If rs("pmlx").Value = "一口价" Then lvi.SubItems.Add("") Else lvi.SubItems.Add(hqcjj(rs("pmid").Value, "").pmzid)
+            If Not IsDBNull(rs("spzt").Value) Then zt = rs("spzt").Value Else zt = 0
             ztwz = ""
-            Select Case sybl
+            Select Case zt
                 Case 0
                     ztwz = "未知"
                 Case 1
@@ -93,9 +93,9 @@ Partial Public Class Form1
             lvi.SubItems.Add(ztwz)
             lvi.SubItems.Add("")
             ListView5.Items.Add(lvi)
-            j.movenext()
+            rs.movenext()
         Loop
-        j.Close()
+        rs.Close()
         Finally
         Button5.Enabled = True
         End Try
@@ -129,23 +129,22 @@ Partial Public Class Form1
     Private Sub ListView5_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView5.SelectedIndexChanged
         On Error Resume Next
         Dim i As Integer
-        Dim xzsy As Double = 0
+        Dim zhekou As Double = 0
         ' A ListView6 row counts when its column 0 equals this spid and its column 2 date is today
         ' or later. Its column 1 value becomes the discount, the last matching row wins, and no
         ' match shows 0.
-        Dim pzgh As Long = ListView5.SelectedItems(0).SubItems(6).Text
+        Dim spid As Long = ListView5.SelectedItems(0).SubItems(6).Text
         For i = 0 To ListView6.Items.Count - 1
-            If pzgh = Val(ListView6.Items(i).SubItems(0).Text) And Today <= ListView6.Items(i).SubItems(2).Text Then xzsy = ListView6.Items(i).SubItems(1).Text
+            If spid = Val(ListView6.Items(i).SubItems(0).Text) And Today <= ListView6.Items(i).SubItems(2).Text Then zhekou = ListView6.Items(i).SubItems(1).Text
         Next
-        Label16.Text = "当前设置拍卖折扣：" & xzsy
+        Label16.Text = "当前设置拍卖折扣：" & zhekou
     End Sub
 
     Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
         If ListView1.SelectedItems.Count > 0 Then
             ' Column 11 of the selected row becomes the search text, and index 4 selects the fifth
             ' tab.
-            Dim sprecid As String = ListView1.SelectedItems(0).SubItems(11).Text
-            TextBox7.Text = sprecid
+            TextBox7.Text = ListView1.SelectedItems(0).SubItems(11).Text
             Button18_Click(sender, e)
             TabControl1.SelectedIndex = 4
         End If
@@ -153,8 +152,7 @@ Partial Public Class Form1
 
     Private Sub Button15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button15.Click
         If ListView2.SelectedItems.Count > 0 Then
-            Dim sprecid As String = ListView2.SelectedItems(0).SubItems(11).Text
-            TextBox7.Text = sprecid
+            TextBox7.Text = ListView2.SelectedItems(0).SubItems(11).Text
             Button18_Click(sender, e)
             TabControl1.SelectedIndex = 4
         End If
