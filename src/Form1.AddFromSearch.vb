@@ -98,10 +98,9 @@ Partial Public Class Form1
     Private Sub Button23_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button23.Click
         If ListView3.SelectedItems.Count > 0 Then
             ' The selected row needs at least eight columns, or SubItems(7) throws.
-            Dim mc As String = ListView3.SelectedItems(0).SubItems(7).Text
-            TextBox7.Text = mc
-            ' TextBox7 is filled before Button18_Click is called, so the name is already in place
-            ' when it runs.
+            TextBox7.Text = ListView3.SelectedItems(0).SubItems(7).Text
+            ' TextBox7 is filled before Button18_Click is called, so the product id is already in
+            ' place when it runs.
             Button18_Click(sender, e)
             TabControl1.SelectedIndex = 4
         End If

@@ -217,13 +217,10 @@ Partial Public Class Form1
 
     Private Sub Button21_Click(sender As Object, e As EventArgs) Handles Button21.Click
         If ListView7.SelectedItems.Count > 0 Then
-            Dim hok As String
             ' Reads the twelfth column (index 11), so this throws if the row has fewer subitems.
             ' The value goes to TextBox7 before Button18_Click runs with it, and then the fifth
             ' tab is shown.
-            hok = ListView7.SelectedItems(0).SubItems(11).Text
-
-            TextBox7.Text = hok
+            TextBox7.Text = ListView7.SelectedItems(0).SubItems(11).Text
 
             Button18_Click(sender, e)
 
