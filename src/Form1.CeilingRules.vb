@@ -37,34 +37,34 @@ Partial Public Class Form1
 
 
         ListView6.Items.Clear()
-        Dim hok As New ListViewItem
-        Dim hok1 As Object
-        Dim hok2 As Object
+        Dim item As ListViewItem
+        Dim rs1 As Object
+        Dim rs2 As Object
 
 
-        hok1 = CreateObject("adodb.recordset")
+        rs1 = CreateObject("adodb.recordset")
         ' The rebuild lists the oldest saved limits first; the values 1 and 1 open a read-only
         ' keyset.
-        hok1.Open("select * from zgcj order by rq asc", conn, 1, 1)
+        rs1.Open("select * from zgcj order by rq asc", conn, 1, 1)
 
-        Do While Not hok1.eof
+        Do While Not rs1.eof
 
-            hok = New ListViewItem
+            item = New ListViewItem
 
-            hok.Text = hok1("gjc").value
+            item.Text = rs1("gjc").value
 
-            hok.SubItems.Add(hok1("zgcj").value)
+            item.SubItems.Add(rs1("zgcj").value)
 
 
-            hok.SubItems.Add(hok1("rq").value)
+            item.SubItems.Add(rs1("rq").value)
 
-            hok2 = CreateObject("adodb.recordset")
+            rs2 = CreateObject("adodb.recordset")
             ' Val turns the key into a numeric spid. A key such as "abc" gives 0, which spid>0
             ' excludes, so all three aggregates come back null.
-            hok2.Open("select max(lsjj),min(cjj),max(spname) from cjj where spid>0 and cjj>1 and spid=" & Val(hok1("gjc").value) & "", conn, 1, 1)
+            rs2.Open("select max(lsjj),min(cjj),max(spname) from cjj where spid>0 and cjj>1 and spid=" & Val(rs1("gjc").value) & "", conn, 1, 1)
             Dim f1, f2 As String
-            If hok2.recordcount > 0 Then
-                f1 = "商品名称：" & hok2(2).value
+            If rs2.recordcount > 0 Then
+                f1 = "商品名称：" & rs2(2).value
             Else
                 f1 = ""
             End If
@@ -72,28 +72,28 @@ Partial Public Class Form1
             ' "??" marks an item with no matching cjj rows; the lowest-deal column is left blank
             ' in that case.
             f2 = "??"
-            If Not IsDBNull(hok2(0).value) Then
-                f2 = hok2(0).value
+            If Not IsDBNull(rs2(0).value) Then
+                f2 = rs2(0).value
             End If
-            hok.SubItems.Add(f2)
+            item.SubItems.Add(f2)
 
-            If Not IsDBNull(hok2(1).value) Then
-                hok.SubItems.Add(hok2(1).value)
+            If Not IsDBNull(rs2(1).value) Then
+                item.SubItems.Add(rs2(1).value)
             Else
-                hok.SubItems.Add("")
+                item.SubItems.Add("")
             End If
 
 
             ' The six columns are: key, limit, save date, top list price, lowest deal price, and
             ' the name label.
-            hok.SubItems.Add(f1)
+            item.SubItems.Add(f1)
 
-            ListView6.Items.Add(hok)
-            hok2.Close()
+            ListView6.Items.Add(item)
+            rs2.Close()
 
-            hok1.movenext()
+            rs1.movenext()
         Loop
-        hok1.Close()
+        rs1.Close()
 
         TextBox3.Text = ""
         TextBox10.Text = ""
@@ -124,55 +124,55 @@ Partial Public Class Form1
         ' This rebuild repeats the one in Button8_Click line for line, so a column change must be
         ' made in both.
         ListView6.Items.Clear()
-        Dim hok As New ListViewItem
-        Dim hok1 As Object
-        Dim hok2 As Object
+        Dim item As ListViewItem
+        Dim rs1 As Object
+        Dim rs2 As Object
 
 
-        hok1 = CreateObject("adodb.recordset")
-        hok1.Open("select * from zgcj order by rq asc", conn, 1, 1)
+        rs1 = CreateObject("adodb.recordset")
+        rs1.Open("select * from zgcj order by rq asc", conn, 1, 1)
 
-        Do While Not hok1.eof
+        Do While Not rs1.eof
 
-            hok = New ListViewItem
+            item = New ListViewItem
 
-            hok.Text = hok1("gjc").value
+            item.Text = rs1("gjc").value
 
-            hok.SubItems.Add(hok1("zgcj").value)
+            item.SubItems.Add(rs1("zgcj").value)
 
 
-            hok.SubItems.Add(hok1("rq").value)
+            item.SubItems.Add(rs1("rq").value)
 
-            hok2 = CreateObject("adodb.recordset")
-            hok2.Open("select max(lsjj),min(cjj),max(spname) from cjj where spid>0 and cjj>1 and spid=" & Val(hok1("gjc").value) & "", conn, 1, 1)
+            rs2 = CreateObject("adodb.recordset")
+            rs2.Open("select max(lsjj),min(cjj),max(spname) from cjj where spid>0 and cjj>1 and spid=" & Val(rs1("gjc").value) & "", conn, 1, 1)
             Dim f1, f2 As String
-            If hok2.recordcount > 0 Then
-                f1 = "商品名称：" & hok2(2).value
+            If rs2.recordcount > 0 Then
+                f1 = "商品名称：" & rs2(2).value
             Else
                 f1 = ""
             End If
 
             f2 = "??"
-            If Not IsDBNull(hok2(0).value) Then
-                f2 = hok2(0).value
+            If Not IsDBNull(rs2(0).value) Then
+                f2 = rs2(0).value
             End If
-            hok.SubItems.Add(f2)
+            item.SubItems.Add(f2)
 
-            If Not IsDBNull(hok2(1).value) Then
-                hok.SubItems.Add(hok2(1).value)
+            If Not IsDBNull(rs2(1).value) Then
+                item.SubItems.Add(rs2(1).value)
             Else
-                hok.SubItems.Add("")
+                item.SubItems.Add("")
             End If
 
 
-            hok.SubItems.Add(f1)
+            item.SubItems.Add(f1)
 
-            ListView6.Items.Add(hok)
-            hok2.Close()
+            ListView6.Items.Add(item)
+            rs2.Close()
 
-            hok1.movenext()
+            rs1.movenext()
         Loop
-        hok1.Close()
+        rs1.Close()
 
         TextBox3.Text = ""
         TextBox10.Text = ""
