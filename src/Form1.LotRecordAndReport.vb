@@ -42,7 +42,7 @@ Partial Public Class Form1
         Dim 文字 As String
         Dim 商品ID As String
         Dim 商品状态 As String
-        Dim 最低价 As Long
+        Dim 设置出价 As Long
         ' The report name carries today's date, so only one export per day is possible, and an
         ' existing file stops the export before any query runs.
         If System.IO.File.Exists(Application.StartupPath & "\" & Format(Now, "yyyyMMdd") & "夺宝岛商品历史价格统计表（数据不完整仅供参考）.xls") = True Then
@@ -73,34 +73,34 @@ Partial Public Class Form1
             rs3.Open("select min(cjj),max(cjj),count(cjj),min(yuanjia) from cjj where cjj>1 and spid=" & rs1("spid").value & " and syzt='" & Replace(rs1("syzt").value, "'", "''") & "'", conn, 1, 1)
             rs4 = CreateObject("adodb.recordset")
             rs4.Open("select zgcj from zgcj where gjc='" & Replace(商品ID, "'", "''") & "'", conn, 1, 1)
-            最低价 = -1
+            设置出价 = -1
             ' The suggested bid stays -1 when zgcj has no row; a Long holds it, so 999 for a
             ' repaired item gives 699.3 and is stored as 699.
             If Not rs4.eof Then
-                最低价 = rs4(0).value
-                If 商品状态 = "使用过" Then 最低价 = 最低价 * 0.8
-                If 商品状态 = "维修过" Then 最低价 = 最低价 * 0.7
+                设置出价 = rs4(0).value
+                If 商品状态 = "使用过" Then 设置出价 = 设置出价 * 0.8
+                If 商品状态 = "维修过" Then 设置出价 = 设置出价 * 0.7
             End If
             ' An aggregate query always returns one row, so a missing original price shows up as a
             ' null fourth column rather than as end of file.
             If Not rs2.eof And Not rs3.eof And Not IsDBNull(rs3(3).value) Then
                 i = i + 1
-                Dim 均价 As Double
-                均价 = -1
+                Dim 折扣 As Double
+                折扣 = -1
                 ' This is the lowest deal price over the lowest original price, for example
                 ' 300/1000 gives 0.3; it fills the discount column and stays -1 when the original
                 ' price is zero.
-                If rs3(3).value > 0 Then 均价 = FormatNumber(rs3(0).value / rs3(3).value, 2)
+                If rs3(3).value > 0 Then 折扣 = FormatNumber(rs3(0).value / rs3(3).value, 2)
                 文字 = 文字 & rs1("spid").value & vbTab
                 文字 = 文字 & Replace(rs2("spname").value, vbCrLf, "") & vbTab
                 文字 = 文字 & rs1("syzt").value & vbTab
                 文字 = 文字 & rs3(3).value & vbTab
-                文字 = 文字 & 均价 & "+" & vbTab
+                文字 = 文字 & 折扣 & "+" & vbTab
                 文字 = 文字 & rs1("lsjj").value & vbTab
                 文字 = 文字 & rs3(0).value & vbTab
                 文字 = 文字 & rs3(1).value & vbTab
                 文字 = 文字 & rs3(2).value & vbTab
-                文字 = 文字 & 最低价 & vbTab & vbCrLf
+                文字 = 文字 & 设置出价 & vbTab & vbCrLf
             End If
             rs2.Close()
             rs3.Close()
