@@ -17,12 +17,12 @@ Partial Public Class Form1
         End If
         ' The first column's text goes through Val, so a leading number is read and any other text
         ' gives 0.
-        Dim x = hqcjj(CLng(Val(ListView3.SelectedItems(0).Text)), "")
+        Dim x = hqcjj(Val(ListView3.SelectedItems(0).Text), "")
         Dim dj As Long = 0
         ' dj becomes 1 whenever the member-level phrase is absent from cyzg, including when cyzg
         ' is empty.
         If InStr(x.cyzg, "京东银牌以下级别会员") = 0 Then dj = 1
-        If Val(x.pmid) <> 0 Then addpm(Val(x.pmid) & " " & TextBox6.Text & " " & CLng(x.dqjg) & " " & dj & " " & x.pmjssj, x, "", "拍卖")
+        If x.pmid <> 0 Then addpm(x.pmid & " " & TextBox6.Text & " " & CLng(x.dqjg) & " " & dj & " " & x.pmjssj, x, "", "拍卖")
         Label8.Enabled = False
         Label8.Text = "正在抢拍..."
         TabControl1.SelectedIndex = 1
@@ -37,19 +37,19 @@ Partial Public Class Form1
             MsgBox("添加拍卖需要在下面选择商品")
             Exit Sub
         End If
-        Dim x = hqcjj(CLng(Val(ListView3.SelectedItems(0).Text)), "")
+        Dim x = hqcjj(Val(ListView3.SelectedItems(0).Text), "")
         Dim dj As Long = 0
         If InStr(x.cyzg, "京东银牌以下级别会员") = 0 Then dj = 1
-        If Val(x.pmid) <> 0 Then
+        If x.pmid <> 0 Then
             ' The fields are pmid, the raw top-price text, dqjg rounded by CLng, dj and pmjssj;
             ' for example pmid 123, price 300, dqjg 120.6 and dj 1 give "123 300 121 1 " followed
             ' by pmjssj.
-            addpm(Val(x.pmid) & " " & TextBox6.Text & " " & CLng(x.dqjg) & " " & dj & " " & x.pmjssj, x, "", "拍卖")
+            addpm(x.pmid & " " & TextBox6.Text & " " & CLng(x.dqjg) & " " & dj & " " & x.pmjssj, x, "", "拍卖")
             Dim rset
             rset = CreateObject("adodb.recordset")
             ' The keyset cursor with optimistic locking lets the row be edited, and doubling
             ' quotes in spid keeps the SQL literal intact.
-            Call rset.open("select * from zgcj where gjc='" & Replace(CStr(x.spid), "'", "''") & "'", conn, 1, 3)
+            Call rset.open("select * from zgcj where gjc='" & Replace(x.spid, "'", "''") & "'", conn, 1, 3)
             ' A new row is added only when no row has this gjc; otherwise the first matching row
             ' is overwritten.
             If rset.recordcount = 0 Then rset.addnew()
