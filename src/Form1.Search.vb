@@ -29,7 +29,7 @@ Partial Public Class Form1
         Dim pmj As xx
         Dim tm1 As Double
         Dim dt As Date
-        Dim url, url2, url3, url4, dom, pmlst, tm2 As String
+        Dim url, title, url3, url4, dom, pmlst, tm2 As String
         Dim html As String = ""
         Dim arr0(), d() As String
         Dim tt, t As Integer
@@ -91,7 +91,7 @@ Partial Public Class Form1
             tt = InStr(tt + 1, arr0(i), "paimai.jd.com")
             tt = InStr(tt + 1, arr0(i), ">")
             t = InStr(tt + 3, arr0(i), "<")
-            url2 = Mid(arr0(i), tt + 1, t - tt - 1)
+            title = Mid(arr0(i), tt + 1, t - tt - 1)
             tm2 = ""
             ' The id is the text before the first quote; a non-numeric id raises an error that is
             ' skipped, so vv keeps the previous lot's id.
@@ -235,9 +235,9 @@ Partial Public Class Form1
                                 If cjj > 0 Then
                                     Call addpm(vv & " " & kjcjj & " " & pmj.dqjg & " " & jsfb, pmj, word, "拍卖")
                                     kjcjj = 0
-                                    pmlst = pmlst & dom & "s<a href=""" & url3 & """ target=_blank>" & url2 & "</a><br> " & szj & "元(" & cjj & pmj.syzt & ") " & pmj.pmid & "<br>"
+                                    pmlst = pmlst & dom & "s<a href=""" & url3 & """ target=_blank>" & title & "</a><br> " & szj & "元(" & cjj & pmj.syzt & ") " & pmj.pmid & "<br>"
                                 Else
-                                    pmlst = pmlst & dom & "s<a href=""" & url3 & """ target=_blank>" & url2 & "</a><br> " & szj & "元(" & cjj & pmj.syzt & ") " & pmj.pmid & "<br>"
+                                    pmlst = pmlst & dom & "s<a href=""" & url3 & """ target=_blank>" & title & "</a><br> " & szj & "元(" & cjj & pmj.syzt & ") " & pmj.pmid & "<br>"
                                 End If
 
                             Else
@@ -252,9 +252,9 @@ Partial Public Class Form1
                             RS2.Close()
                             ' Fills in missing names for this product's stored sales from the
                             ' listing title.
-                            conn.Execute("update cjj set spname='" & Replace(url2, "'", "''") & "' where spid=" & sp & " and isnull(spname)")
+                            conn.Execute("update cjj set spname='" & Replace(title, "'", "''") & "' where spid=" & sp & " and isnull(spname)")
                             If cjj > 0 Then
-                                pmlst = pmlst & dom & "s<a href=""" & url3 & """ target=_blank>" & url2 & "</a><br> " & szj & "元(" & cjj & pmj.syzt & " ,历史成交均价" & avj & "元) " & pmj.pmid & "<br>"
+                                pmlst = pmlst & dom & "s<a href=""" & url3 & """ target=_blank>" & title & "</a><br> " & szj & "元(" & cjj & pmj.syzt & " ,历史成交均价" & avj & "元) " & pmj.pmid & "<br>"
                             End If
                         End If
                     End If
@@ -284,7 +284,7 @@ Partial Public Class Form1
                 tt = InStr(d(i), "k>")
                 tt = InStr(tt + 1, d(i), ">")
                 t = InStr(tt + 1, d(i), "<")
-                url2 = Mid(d(i), tt + 1, t - tt - 1)
+                title = Mid(d(i), tt + 1, t - tt - 1)
                 ' For lots with zt 2 the row keyed by pmid is updated, or added when absent; lock
                 ' type 3 allows the Update.
                 If pmj.zt = 2 Then
@@ -300,7 +300,7 @@ Partial Public Class Form1
                     RS1("pmid") = vv
                     RS1("spid") = sp
                     RS1("lrsj") = Format(Now, "yyyy-MM-dd HH:mm:ss")
-                    RS1("spname") = url2
+                    RS1("spname") = title
                     RS1.Update()
                     ' Start 1 and count 1 change only the first link end of each case form in the
                     ' whole string per won lot.
