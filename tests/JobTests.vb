@@ -1,4 +1,4 @@
-''' <summary>One test a job of shared/jobs.md, driven through Form1's own handlers.</summary>
+''' <summary>One test for each job the program offers, driven through Form1's own handlers.</summary>
 Public Class JobTests
     Const Headphones As String = "insert into cjj (pmid,spid,pmlx,pmjssj,cjj,syzt,spname,yuanjia) values (11,100001,'拍卖',julianday('now','localtime')-1,900,'未使用','索尼耳机',2299)"
 
